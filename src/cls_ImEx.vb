@@ -428,7 +428,7 @@ Public Class cls_ImEx
             sb.Append((vbNewLine))
             sb.Append(" <Export>")
             sb.Append((vbNewLine))
-            sb.Append("     <Safe>" & XMLEscape(clsSettings.SafeGetActive) & "</Safe>")
+            sb.Append("     <Safe>" & XMLEscape(clsSettings.SafeGetActive(Nothing, False, "")) & "</Safe>")
             sb.Append((vbNewLine))
             sb.Append("     <Date>" & Date.Now.ToLongDateString & "</Date>")
             sb.Append((vbNewLine))
@@ -540,7 +540,7 @@ Public Class cls_ImEx
 
         Dim drow As DataRow
         Try
-            sb.Append(intLT.getMessage("lblDatabase") & ":" & vbTab & clsSettings.SafeGetActive)
+            sb.Append(intLT.getMessage("lblDatabase") & ":" & vbTab & clsSettings.SafeGetActive(Nothing, False, ""))
             sb.Append((vbNewLine))
             sb.Append(intLT.getMessage("lblExportDate") & ":" & vbTab & Date.Now.ToLongDateString)
             sb.Append((vbNewLine))
@@ -633,7 +633,7 @@ Public Class cls_ImEx
         Dim sb As New System.Text.StringBuilder
 
         Try
-            sb.Append(intLT.getMessage("lblTANLists") & ":" & vbTab & clsSettings.SafeGetActive)
+            sb.Append(intLT.getMessage("lblTANLists") & ":" & vbTab & clsSettings.SafeGetActive(Nothing, False, ""))
             sb.Append((vbNewLine))
             sb.Append(intLT.getMessage("lblExportDate") & ":" & vbTab & Date.Now.ToLongDateString)
             sb.Append((vbNewLine))

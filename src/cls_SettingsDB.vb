@@ -114,12 +114,12 @@ Public Class cls_SettingsDB
     '
     Public Sub New(ByVal Config As String)
         strConfigPath = Config
-        cnSQL = New SqlCeConnection("Data Source=" & strConfigPath & ";password=<settings-db-password>")
+        cnSQL = New SqlCeConnection("Data Source=" & strConfigPath & ";password=YOUR_DB_PASSWORD")
         cnSQL.Open()
     End Sub
 
     Private Sub ReConnect()
-        cnSQL = New SqlCeConnection("Data Source=" & strConfigPath & ";password=<settings-db-password>")
+        cnSQL = New SqlCeConnection("Data Source=" & strConfigPath & ";password=YOUR_DB_PASSWORD")
         cnSQL.Open()
     End Sub
     Public Sub ReOpenConnection()

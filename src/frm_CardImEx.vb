@@ -8,6 +8,14 @@ Public Class frm_CardImEx
     Dim ToolBarType As TBARTYPE
     Dim clsHelper As New int_pW_Helper
 
+    ' Toolbar image indexes of FillToolBar
+    Private Enum TBAR
+        Help = 0
+        Lock = 2
+        Cancel = 5
+        OK = 6
+    End Enum
+
     Public Sub New()
         MyBase.New()
         InitializeComponent()
@@ -113,16 +121,16 @@ Public Class frm_CardImEx
 
                 'Hilfetext
                 If clsSafe Is Nothing Then
-                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.OK_Help_Cancel, "lblHelpCaption", New String() {"Help_CardImEx1", "Help_CardImEx2", "Help_CardImEx3", "Help_CardImEx4", "Help_CardImEx5", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELP, "lblHelpCaption", New String() {"Help_CardImEx1", "Help_CardImEx2", "Help_CardImEx3", "Help_CardImEx4", "Help_CardImEx5", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
                 Else
                     ' The lock help entry is listed only when the toolbar type includes the lock
                     ' button, so the help matches the buttons shown.
                     If clsSafe.SAFE Then
                         'With lock
-                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.OK_Help_Cancel_Lock, "lblHelpCaption", New String() {"Help_CardImEx1", "Help_CardImEx2", "Help_CardImEx3", "Help_CardImEx4", "Help_CardImEx5", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp", "Help_cmdLock"}, False, False)
+                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELPLOCK, "lblHelpCaption", New String() {"Help_CardImEx1", "Help_CardImEx2", "Help_CardImEx3", "Help_CardImEx4", "Help_CardImEx5", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp", "Help_cmdLock"}, False, False)
                     Else
                         'without lock
-                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.OK_Help_Cancel, "lblHelpCaption", New String() {"Help_CardImEx1", "Help_CardImEx2", "Help_CardImEx3", "Help_CardImEx4", "Help_CardImEx5", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
+                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELP, "lblHelpCaption", New String() {"Help_CardImEx1", "Help_CardImEx2", "Help_CardImEx3", "Help_CardImEx4", "Help_CardImEx5", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
                     End If
                 End If
 

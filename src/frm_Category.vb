@@ -159,9 +159,9 @@ Partial Public Class frm_Category
                 Call SoundHint(SOUNDTYPE.MENUOPEN)
 
                 If clsSafe.SAFE = True Then
-                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.ADDHELPLOCK, "lblHelpCaption", New String() {"Help_Category1", "Help_Category2", "Help_Category3", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp", "Help_cmdLock"}, False, False)
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELPLOCK, "lblHelpCaption", New String() {"Help_Category1", "Help_Category2", "Help_Category3", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp", "Help_cmdLock"}, False, False)
                 Else
-                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.ADDHELP, "lblHelpCaption", New String() {"Help_Category1", "Help_Category2", "Help_Category3", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELP, "lblHelpCaption", New String() {"Help_Category1", "Help_Category2", "Help_Category3", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
                 End If
 
 

@@ -29,7 +29,7 @@ Partial Public Class frm_Choice
     ''' Created only when Choice is File, which is the only mode whose click handlers use it.
     ''' Closing checks for Nothing because other modes never create it.
     ''' </summary>
-    Private plrWave As cylaRia.dev.Audio.Player
+    Private plrWave As pocketWorks.dev.Audio.Player
     Private clsHelper As New int_pW_Helper
 
     ''' <summary>
@@ -421,7 +421,7 @@ Partial Public Class frm_Choice
                     ladvChoice.DataRows.Add(tFRow)
                 Next
 
-                plrWave = New cylaRia.dev.Audio.Player
+                plrWave = New pocketWorks.dev.Audio.Player
 
             Case CHOICETYPE.Category
                 lblChoiceHeader.Text = intLT.getMessage("lblChoiceHeader_Category")

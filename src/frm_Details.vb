@@ -239,10 +239,10 @@ Public Class frm_Details
                         ' Without SAFE the lock icon was removed at load, so the help list leaves
                         ' out Help_cmdLock.
                         If clsSafe.SAFE Then
-                            ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.TB_HELP_DETAILS_SAFE, "lblHelpCaption", New String() {"Help_Details1", _
+                            ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", New String() {"Help_Details1", _
                             "Help_Details2", "Help_Details3", "Help_Details4", "Help_cmdBack", "Help_cmdHelp", "Help_cmdLock"}, False, False)
                         Else
-                            ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.TB_HELP_DETAILS_FREE, "lblHelpCaption", New String() {"Help_Details1", "Help_Details2", "Help_Details3", "Help_Details4", "Help_cmdBack", "Help_cmdHelp"}, False, False)
+                            ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.BACKHELP, "lblHelpCaption", New String() {"Help_Details1", "Help_Details2", "Help_Details3", "Help_Details4", "Help_cmdBack", "Help_cmdHelp"}, False, False)
                         End If
                         ' This restores the maximized window after help has been shown at normal
                         ' size.

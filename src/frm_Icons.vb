@@ -177,7 +177,7 @@ Public Class frm_Icons
                 SoundHint(SOUNDTYPE.MENUOPEN)
 
                 If clsSafe.SAFE = True Then
-                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.HELP_MODE_LOCK, "lblHelpCaption", New String() {"Help_Icons1", "Help_Icons2", "Help_cmdBack", "Help_cmdHelp", "Help_cmdLock"}, False, False)
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", New String() {"Help_Icons1", "Help_Icons2", "Help_cmdBack", "Help_cmdHelp", "Help_cmdLock"}, False, False)
                 Else
                     ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.HELP, "lblHelpCaption", New String() {"Help_Icons1", "Help_Icons2", "Help_cmdBack", "Help_cmdHelp"}, False, False)
                 End If

@@ -96,11 +96,11 @@ Public Class frm_ImEx
                 SoundHint(SOUNDTYPE.MENUOPEN)
                 ' The lock help page is listed only when clsSafe.SAFE is set.
                 If clsSafe.SAFE Then
-                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.HLP1PW_PWVSPW, "lblHelpCaption", _
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELPLOCK, "lblHelpCaption", _
                     New String() {"Help_ImEx1", "Help_ImEx2", "Help_ImEx3", "Help_ImEx4", "Help_ImEx5", "Help_ImEx6", _
                     "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp", "Help_cmdLock"}, False, False)
                 Else
-                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.HLP1PW, "lblHelpCaption", _
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELP, "lblHelpCaption", _
                     New String() {"Help_ImEx1", "Help_ImEx2", "Help_ImEx3", "Help_ImEx4", "Help_ImEx5", "Help_ImEx6", _
                     "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
                 End If

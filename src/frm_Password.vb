@@ -16,6 +16,14 @@ Public Class frm_Password
     ''' </summary>
     Private ToolBarType As TBARTYPE              'Determines the toolbar type
 
+    ' Toolbar image indexes of FillToolBar
+    Private Enum TBarButton
+        Help = 0
+        LockProgram = 2
+        Cancel = 5
+        Done = 6
+    End Enum
+
     'True: a result of this window will be, 
     'that the password state has changed
     Public bStateChanged As Boolean = False 'false by default
@@ -145,7 +153,7 @@ Public Class frm_Password
                     frmTemp = frmLogIn
                     limgSmall = frmTemp.limgSmall
 
-                    ShowHelp(Nothing, limgSmall, TBARTYPE.LOGIN_CHANGE, "lblHelpCaption", _
+                    ShowHelp(Nothing, limgSmall, TBARTYPE.CANCELOKHELPLOCK, "lblHelpCaption", _
                              New String() {"Help_Password1", "Help_Password2", "Help_Password3", _
                                            "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp", "Help_cmdLock"}, False, False)
 
@@ -155,7 +163,7 @@ Public Class frm_Password
                     frmTemp = frmLogIn
                     limgSmall = frmTemp.limgSmall
 
-                    ShowHelp(Nothing, limgSmall, TBARTYPE.LOGIN_NEW, "lblHelpCaption", _
+                    ShowHelp(Nothing, limgSmall, TBARTYPE.CANCELOKHELP, "lblHelpCaption", _
                              New String() {"Help_Password1", "Help_Password2", "Help_Password3", _
                                            "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
 

@@ -290,7 +290,7 @@ Partial Public Class frm_TANItems
                         strHelp(6) = "Help_cmdBack"
                         strHelp(7) = "Help_cmdHelp"
                         strHelp(8) = "Help_cmdLock"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.TYPE_H, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", strHelp, False, False)
                     Else
                         ReDim strHelp(7)
                         strHelp(0) = "Help_TANItems_Use1"
@@ -301,7 +301,7 @@ Partial Public Class frm_TANItems
                         strHelp(5) = "Help_TANItems_Use6"
                         strHelp(6) = "Help_cmdBack"
                         strHelp(7) = "Help_cmdHelp"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.TYPE_G, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELP, "lblHelpCaption", strHelp, False, False)
                     End If
                 Else
                     'TAN show
@@ -315,7 +315,7 @@ Partial Public Class frm_TANItems
                         strHelp(5) = "Help_cmdBack"
                         strHelp(6) = "Help_cmdHelp"
                         strHelp(7) = "Help_cmdLock"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.TYPE_H, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", strHelp, False, False)
                     Else
                         ReDim strHelp(6)
                         strHelp(0) = "Help_TANItems_Edit1"
@@ -325,7 +325,7 @@ Partial Public Class frm_TANItems
                         strHelp(4) = "Help_cmdEdit"
                         strHelp(5) = "Help_cmdBack"
                         strHelp(6) = "Help_cmdHelp"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.TYPE_G, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELP, "lblHelpCaption", strHelp, False, False)
                     End If
                 End If
 

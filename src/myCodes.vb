@@ -588,7 +588,7 @@ Module modMain
 #Region " Others "
     ' Abholen der ApplicationPath
     Public Function AppPath() As String
-        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase.ToString)
+        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
     End Function
 
     ' Transparenz bei Bildern simulieren
@@ -781,7 +781,7 @@ Public Class int_pW_LanguageText
 
     ' Abholen der ApplicationPath
     Private Shared Function AppPath() As String
-        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase.ToString)
+        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
     End Function
 
 End Class

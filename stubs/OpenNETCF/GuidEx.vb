@@ -1,0 +1,11 @@
+' Stands in for OpenNETCF.GuidEx (OpenNETCF Smart Device Framework): hands on to System.Guid.
+
+Namespace OpenNETCF
+
+    Public Class GuidEx
+        Public Shared Function NewGuid() As System.Guid
+            Return System.Guid.NewGuid()
+        End Function
+    End Class
+
+End Namespace
