@@ -168,7 +168,7 @@ Partial Public Class frm_Cards
                     .LabelFont = New Font("Tahoma", 9, FontStyle.Bold)
                     .TextFont = New Font("Tahoma", 9, FontStyle.Regular)
                     .Name = "dtvtxtField" & i.ToString.PadLeft(2, "0"c)
-                    .Label = intLT.getMessage("lblField") & " " & (i + 1).ToString & ":"
+                    .Label = intLT.getMessage("lblField") & " " & (i + 1).ToString
                     .Text = strFieldNames(i)
                 End With
                 .Items.Add(itmName)

@@ -581,6 +581,10 @@ Module modMain
 
         End Select
 
+        ' The handheld shows the toolbar in its bottom bar, below the 240x268 client area.
+        TBar.Dock = DockStyle.Bottom
+        TBar.FindForm.ClientSize = New Size(240, 268 + TBar.Height)
+
     End Sub
 
 #End Region

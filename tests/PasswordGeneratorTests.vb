@@ -1,4 +1,5 @@
 Imports System.Text.RegularExpressions
+Imports Resco.Controls
 Imports myCodes
 
 Public Class PasswordGeneratorTests
@@ -20,6 +21,30 @@ Public Class PasswordGeneratorTests
             Assert.Matches(kv.Value, pw)
         Next
         Assert.Equal("", helper.PWGen(0, int_pW_Helper.PWGENTYPE.NUMERIC))
+    End Sub
+
+    ' J20: a record field's context menu opens the generator; the password made there fills the field.
+    <Fact>
+    Public Sub GeneratedPasswordFillsTheRecordField()
+        NewSettings()
+        NewSafe("Gen").CategoryAdd("Web", "", "")
+        Dim frm As New frm_Item(TBARTYPE.CANCELOKHELP, clsSafe.CategoryList.Rows(0)("GUID").ToString)
+        frm.Show()
+        frm.dtvItem.SelectedItem = frm.dtvItem.Items("dtvtxtField00")
+        Using d As New Dialogs(
+            Sub(g)
+                Dim gen As frm_PWGen = CType(g, frm_PWGen)
+                CType(gen.dtvPWGen.Items("dtvcbxType"), ItemComboBox).SelectedIndex = int_pW_Helper.PWGENTYPE.NUMERIC
+                CType(gen.dtvPWGen.Items("dtvcbxLength"), ItemComboBox).SelectedIndex = 12 - 4
+                Raise(gen.dtvPWGen, "ItemClick", New ItemEventArgs(gen.dtvPWGen.Items("dtvlnkGenerate")))
+                gen.DialogResult = DialogResult.OK
+            End Sub)
+            Raise(frm.mitPWGen, "Click", EventArgs.Empty)
+            Assert.Equal({"frm_PWGen"}, d.Shown)
+        End Using
+        Assert.Matches("^[0-9]{12}$", frm.dtvItem.Items("dtvtxtField00").Text)
+        frm.DialogResult = DialogResult.Cancel
+        frm.Close()
     End Sub
 
 End Class

@@ -37,12 +37,26 @@ Namespace OpenNETCF.Windows.Forms
 
         Private Function LoadSound() As System.Media.SoundPlayer
             Try
-                If mLocation = "" OrElse Not IO.File.Exists(mLocation) Then Return Nothing
+                If mLocation = "" OrElse Not IO.File.Exists(mLocation) OrElse Not HasSoundCard() Then Return Nothing
                 Dim player As New System.Media.SoundPlayer(mLocation)
                 player.Load()
                 Return player
             Catch ex As Exception
                 Return Nothing
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Mono's System.Media.SoundPlayer hangs when ALSA finds no sound card, so on Linux a card
+        ''' must be listed in /proc/asound/cards.
+        ''' </summary>
+        Private Shared Function HasSoundCard() As Boolean
+            If IO.Path.DirectorySeparatorChar <> "/"c Then Return True
+            Try
+                Dim cards As String = IO.File.ReadAllText("/proc/asound/cards")
+                Return cards.Trim <> "" AndAlso Not cards.Contains("no soundcards")
+            Catch ex As Exception
+                Return False
             End Try
         End Function
 
