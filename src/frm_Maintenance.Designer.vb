@@ -14,9 +14,7 @@ Partial Class frm_Maintenance
     Friend WithEvents dtvMaintenance As Resco.Controls.DetailView
 
     Private Sub InitializeComponent()
-        Dim dtvitm_ProgramPass As Resco.Controls.ItemTextBox = New Resco.Controls.ItemTextBox
         Dim dtvitm_Action As Resco.Controls.ItemComboBox = New Resco.Controls.ItemComboBox
-        Dim dtvitm_SpacingAction As Resco.Controls.Item = New Resco.Controls.Item
         Dim dtvitm_Database As Resco.Controls.ItemComboBox = New Resco.Controls.ItemComboBox
         Dim dtvitm_Password As Resco.Controls.ItemTextBox = New Resco.Controls.ItemTextBox
         Dim dtvitm_Location As Resco.Controls.ItemComboBox = New Resco.Controls.ItemComboBox
@@ -41,22 +39,12 @@ Partial Class frm_Maintenance
         'dtvMaintenance
         '
         Me.dtvMaintenance.ForeColor = System.Drawing.SystemColors.ControlText
-        dtvitm_ProgramPass.Label = "dtvtxtProgramPass"
-        dtvitm_ProgramPass.LabelAlignment = System.Windows.Forms.HorizontalAlignment.Left
-        dtvitm_ProgramPass.LabelFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
-        dtvitm_ProgramPass.MaxLength = 64
-        dtvitm_ProgramPass.Name = "dtvtxtProgramPass"
-        dtvitm_ProgramPass.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
-        dtvitm_ProgramPass.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
         dtvitm_Action.DropDownStyle = Resco.Controls.RescoComboBoxStyle.DropDownList
         dtvitm_Action.Label = "dtvcbxAction"
         dtvitm_Action.LabelAlignment = System.Windows.Forms.HorizontalAlignment.Left
         dtvitm_Action.LabelFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
         dtvitm_Action.Name = "dtvcbxAction"
         dtvitm_Action.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
-        dtvitm_SpacingAction.Height = 12
-        dtvitm_SpacingAction.ItemBorder = Resco.Controls.ItemBorder.None
-        dtvitm_SpacingAction.Name = "Delimiter01"
         dtvitm_Database.DropDownStyle = Resco.Controls.RescoComboBoxStyle.DropDownList
         dtvitm_Database.Label = "dtvcbxDatabase"
         dtvitm_Database.LabelAlignment = System.Windows.Forms.HorizontalAlignment.Left
@@ -88,9 +76,7 @@ Partial Class frm_Maintenance
         dtvitm_FileName.MaxLength = 128
         dtvitm_FileName.Name = "dtvtxtFileName"
         dtvitm_FileName.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
-        Me.dtvMaintenance.Items.Add(dtvitm_ProgramPass)
         Me.dtvMaintenance.Items.Add(dtvitm_Action)
-        Me.dtvMaintenance.Items.Add(dtvitm_SpacingAction)
         Me.dtvMaintenance.Items.Add(dtvitm_Database)
         Me.dtvMaintenance.Items.Add(dtvitm_Password)
         Me.dtvMaintenance.Items.Add(dtvitm_Location)

@@ -24,11 +24,6 @@ Partial Public Class frm_Maintenance
     ' Rows of SafeGetList, in the order of the database box.
     Private dtblSafes As DataTable
 
-    ' True while the program password (safe mode) has not been given yet.
-    Private bGate As Boolean = False
-
-    ' True while LockCount runs; a Closing raised by its Application.Exit goes ahead.
-    Private bChecking As Boolean = False
 
 #End Region
 
@@ -90,15 +85,8 @@ Partial Public Class frm_Maintenance
 
         dtvMaintenance.Items("dtvtxtFileName").Text = Format(Date.Now, "yyyyMMdd") & "-Backup"
 
-        ' In safe mode the program password is asked first, as in frm_Settings.
-        bGate = clsSettings.SAFEMODE
-
         CType(dtvMaintenance.Items("dtvcbxAction"), ItemComboBox).SelectedIndex = ACTION.Clean
         Call ShowItems()
-
-        If bGate = True Then
-            dtvMaintenance.Items("dtvtxtProgramPass").SetFocus()
-        End If
 
         Cursor.Current = Cursors.Default
 
@@ -131,7 +119,6 @@ Partial Public Class frm_Maintenance
 
         With intLT
             lblMaintenanceCaption.Text = .getMessage("lblMaintenanceCaption")
-            dtvMaintenance.Items("dtvtxtProgramPass").Label = .getMessage("dtvMaintenancetxtProgramPass")
             dtvMaintenance.Items("dtvcbxAction").Label = .getMessage("dtvMaintenancecbxAction")
             CType(dtvMaintenance.Items("dtvcbxAction"), ItemComboBox).Add(.getMessage("dtvMaintenancecbxAction_Clean"))
             CType(dtvMaintenance.Items("dtvcbxAction"), ItemComboBox).Add(.getMessage("dtvMaintenancecbxAction_BackUp"))
@@ -146,7 +133,7 @@ Partial Public Class frm_Maintenance
     End Sub
 
     ''' <summary>
-    ''' Shows the items the chosen action needs; while bGate only the program password.
+    ''' Shows the items the chosen action needs.
     ''' </summary>
     Private Sub ShowItems()
 
@@ -156,14 +143,11 @@ Partial Public Class frm_Maintenance
         If iSafe >= 0 Then bEncrypted = CBool(dtblSafes.Rows(iSafe).Item("Encrypted"))
 
         With dtvMaintenance
-            .Items("dtvtxtProgramPass").Visible = bGate
-            .Items("dtvcbxAction").Visible = Not bGate
-            .Items("Delimiter01").Visible = Not bGate
-            .Items("dtvcbxDatabase").Visible = Not bGate And iAction = ACTION.Clean
-            .Items("dtvtxtPassword").Visible = Not bGate And iAction = ACTION.Clean And bEncrypted
-            .Items("dtvcbxLocation").Visible = Not bGate And iAction <> ACTION.Clean
-            .Items("dtvcbxFile").Visible = Not bGate And iAction = ACTION.Restore
-            .Items("dtvtxtFileName").Visible = Not bGate And iAction = ACTION.BackUp
+            .Items("dtvcbxDatabase").Visible = iAction = ACTION.Clean
+            .Items("dtvtxtPassword").Visible = iAction = ACTION.Clean And bEncrypted
+            .Items("dtvcbxLocation").Visible = iAction <> ACTION.Clean
+            .Items("dtvcbxFile").Visible = iAction = ACTION.Restore
+            .Items("dtvtxtFileName").Visible = iAction = ACTION.BackUp
         End With
 
     End Sub
@@ -211,7 +195,7 @@ Partial Public Class frm_Maintenance
                 ' HELP
                 Cursor.Current = Cursors.WaitCursor
                 Call SoundHint(SOUNDTYPE.MENUOPEN)
-                ShowHelp(Nothing, frmLogIn.limgSmall, ToolBarType, "lblHelpCaption", New String() {"Help_Maintenance1", "Help_Maintenance2", "Help_Maintenance3", "Help_Maintenance4", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
+                ShowHelp(Nothing, frmLogIn.limgSmall, ToolBarType, "lblHelpCaption", New String() {"Help_Maintenance1", "Help_Maintenance2", "Help_Maintenance3", "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
                 tbarMain.Buttons(2).Pushed = False
 
         End Select
@@ -251,34 +235,9 @@ Partial Public Class frm_Maintenance
             Return
         End If
 
-        If bChecking = True Then Return
-
         If Me.DialogResult <> Windows.Forms.DialogResult.Cancel Then
 
             Dim strPath As String
-
-            ' program password first (safe mode); a match shows the actions and keeps the form open
-            If bGate = True Then
-                If dtvMaintenance.Items("dtvtxtProgramPass").Text = clsSettings.PASSWORD Then
-                    Call LockCount(True)
-                    bGate = False
-                    Call ShowItems()
-                    dtvMaintenance.Items("dtvcbxAction").SetFocus()
-                ElseIf dtvMaintenance.Items("dtvtxtProgramPass").Text = "" Then
-                    MessageBox.Show(intLT.getMessage("msgInf_PasswordNotSupplied"), intLT.getMessage("msgCapt_Notice"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
-                    dtvMaintenance.Items("dtvtxtProgramPass").SetFocus()
-                Else
-                    ' The third wrong password in safe mode locks and quits (LockCount).
-                    bChecking = True
-                    If LockCount(False) = True Then Return
-                    bChecking = False
-                    MessageBox.Show(intLT.getMessage("msgErr_WrongPassword"), intLT.getMessage("msgCapt_Error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                    dtvMaintenance.Items("dtvtxtProgramPass").Text = ""
-                    dtvMaintenance.Items("dtvtxtProgramPass").SetFocus()
-                End If
-                e.Cancel = True
-                Return
-            End If
 
             Select Case CType(dtvMaintenance.Items("dtvcbxAction"), ItemComboBox).SelectedIndex
 

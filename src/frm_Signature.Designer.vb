@@ -51,8 +51,9 @@ Partial Class frm_Signature
         'pbxSignature
         '
         Me.pbxSignature.BackColor = System.Drawing.Color.White
-        Me.pbxSignature.Location = New System.Drawing.Point(4, 38)
-        Me.pbxSignature.Size = New System.Drawing.Size(232, 128)
+        Me.pbxSignature.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.pbxSignature.Location = New System.Drawing.Point(3, 37)
+        Me.pbxSignature.Size = New System.Drawing.Size(234, 130)
         '
         'dtvSignature
         '

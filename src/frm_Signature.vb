@@ -12,7 +12,8 @@ Partial Public Class frm_Signature
     ''' </summary>
     Friend stMem As New System.IO.MemoryStream
 
-    ' The pad has one fixed size in every screen layout, so a stored drawing always fits.
+    ' The pad has one fixed size in every screen layout, so a stored drawing always fits. The
+    ' picture box is 2 pixels larger for its border.
     Private Const intPadWidth As Integer = 232
     Private Const intPadHeight As Integer = 128
 
@@ -272,21 +273,21 @@ Partial Public Class frm_Signature
                 pnlSignature.Bounds = New Rectangle(0, 0, 240, 188)
                 pnlCaption.Bounds = New Rectangle(0, 2, 240, 32)
                 lblSignatureCaption.Bounds = New Rectangle(2, 8, 236, 20)
-                pbxSignature.Bounds = New Rectangle(4, 38, intPadWidth, intPadHeight)
+                pbxSignature.Bounds = New Rectangle(3, 37, intPadWidth + 2, intPadHeight + 2)
                 dtvSignature.Bounds = New Rectangle(0, 168, 240, 20)
 
             Case screenTypeEnum.portrait
                 pnlSignature.Bounds = New Rectangle(0, 0, 240, 268)
                 pnlCaption.Bounds = New Rectangle(0, 2, 240, 32)
                 lblSignatureCaption.Bounds = New Rectangle(2, 8, 236, 20)
-                pbxSignature.Bounds = New Rectangle(4, 38, intPadWidth, intPadHeight)
+                pbxSignature.Bounds = New Rectangle(3, 37, intPadWidth + 2, intPadHeight + 2)
                 dtvSignature.Bounds = New Rectangle(0, 168, 240, 20)
 
             Case screenTypeEnum.landscape
                 pnlSignature.Bounds = New Rectangle(0, 0, 320, 188)
                 pnlCaption.Bounds = New Rectangle(0, 2, 320, 32)
                 lblSignatureCaption.Bounds = New Rectangle(2, 8, 306, 20)
-                pbxSignature.Bounds = New Rectangle(44, 38, intPadWidth, intPadHeight)
+                pbxSignature.Bounds = New Rectangle(43, 37, intPadWidth + 2, intPadHeight + 2)
                 dtvSignature.Bounds = New Rectangle(40, 168, 240, 20)
 
         End Select

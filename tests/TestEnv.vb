@@ -10,9 +10,9 @@ Imports myCodes
 Public Module TestEnv
 
     ''' <summary>
-    ''' The databases' folder, written the program's way (MONO_IOMAP maps it to /tmp/myCodesTests).
+    ''' The databases' folder, written the program's way (MONO_IOMAP maps it to /tmp/myCodesTests<process id>).
     ''' </summary>
-    Public ReadOnly DataDir As String = "\tmp\myCodesTests"
+    Public ReadOnly DataDir As String = "\tmp\myCodesTests" & Process.GetCurrentProcess.Id
 
     Public Sub NewSettings()
         CloseSafe()
