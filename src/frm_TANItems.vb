@@ -508,7 +508,7 @@ Partial Public Class frm_TANItems
                         CType(dtvTANItems.Items.Item("dtvcbxTANID"), Resco.Controls.ItemComboBox).SelectedItem = CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TANID")
                     Case 2
                         'use the tan
-                        OpenNETCF.Windows.Forms.Clipboard.SetClipboardText(dtvTANItems.Items.Item("dtvtxtTAN2").Text)
+                        OpenNETCF.Windows.Forms.Clipboard.SetClipboardText(CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TAN").ToString)
                         SoundHint(SOUNDTYPE.MENUOPEN)
                         clsSafe.TANUseTAN(strListID, CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TANID"), "")
 
