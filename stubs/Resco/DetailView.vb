@@ -619,9 +619,18 @@ Namespace Resco.Controls
                 If e.Button = MouseButtons.Left Then Activate()
             End Sub
 
+            ' The key pressed here: a key-up whose key went down elsewhere (closing a message box) is not a click.
+            Private m_down As Keys
+
+            Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
+                MyBase.OnKeyDown(e)
+                m_down = e.KeyCode
+            End Sub
+
             Protected Overrides Sub OnKeyUp(ByVal e As KeyEventArgs)
                 MyBase.OnKeyUp(e)
-                If Not e.Handled AndAlso (e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Space) Then Activate()
+                If Not e.Handled AndAlso e.KeyCode = m_down AndAlso (e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Space) Then Activate()
+                m_down = Keys.None
             End Sub
 
             Private Sub Activate()
