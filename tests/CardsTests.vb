@@ -1,0 +1,132 @@
+Imports System.IO
+Imports Resco.Controls
+Imports myCodes
+
+Public Class CardsTests
+
+    ' J17: Program > Cards lists the cards; a card is added with its fields, types and icon, edited,
+    ' copied and deleted there. The standard card offers neither edit nor delete.
+    <Fact>
+    Public Sub CardsAreAddedEditedCopiedAndDeleted()
+        NewSettings()
+        NewSafe("B-Cards").CategoryAdd("Net", "", "Wifi")
+        Dim strIcon As String = "B-Icon" & Process.GetCurrentProcess.Id
+        Using ico As Stream = GetType(frm_Main).Assembly.GetManifestResourceStream("myCodes.check.ico"), fs As FileStream = File.Create(strAppPath & "\icons\" & strIcon & ".ico")
+            ico.CopyTo(fs)
+        End Using
+        Dim frm As New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.Card, False)
+        frm.Show()
+        Try
+            ' add: two fields, the second a password, and the icon from the icon chooser
+            Using d As New Dialogs(
+                Sub(f)
+                    Dim c As frm_Cards = CType(f, frm_Cards)
+                    c.dtvCards.Items("dtvtxtName").Text = "Wifi"
+                    CType(c.dtvCards.Items("dtvcbxFields"), ItemComboBox).SelectedIndex = 1
+                    c.dtvCards.Items("dtvtxtField00").Text = "Network"
+                    c.dtvCards.Items("dtvtxtField01").Text = "Key"
+                    CType(c.dtvCards.Items("dtvcbxType01"), ItemComboBox).SelectedIndex = 4
+                    c.BeginInvoke(Sub()
+                                      Raise(c.dtvCards, "ItemClick", New ItemEventArgs(c.dtvCards.Items("dtvlnkIcon")))
+                                      c.DialogResult = DialogResult.OK
+                                  End Sub)
+                End Sub,
+                Sub(f)
+                    Dim lbx As OpenNETCF.Windows.Forms.ListBoxEx = CType(f, frm_Icons).lbxIcons
+                    For i As Integer = 0 To lbx.Items.Count - 1
+                        If lbx.Items(i).ToString = strIcon Then lbx.SelectedIndex = i
+                    Next
+                    f.DialogResult = DialogResult.OK
+                End Sub)
+                Raise(frm.cmdAdd, "Click", EventArgs.Empty)
+                Assert.Equal({"frm_Cards", "frm_Icons"}, d.Shown)
+            End Using
+            Dim card As DataRow = clsSettings.CardsGetCard("Wifi")
+            Assert.Equal(strIcon, card("Icon"))
+            Assert.Equal(2, CInt(card("FieldCount")))
+            Assert.Equal("Key", card("Field01"))
+            Assert.Equal(4, CInt(card("Type01")))
+
+            ' edit: renamed (the category's default card follows) and a third field
+            Using d As New Dialogs(
+                Sub(f)
+                    Dim c As frm_Cards = CType(f, frm_Cards)
+                    c.dtvCards.Items("dtvtxtName").Text = "Wireless"
+                    CType(c.dtvCards.Items("dtvcbxFields"), ItemComboBox).SelectedIndex = 2
+                    c.DialogResult = DialogResult.OK
+                End Sub)
+                Click(frm, "Wifi", 2)
+                Assert.Equal({"frm_Cards"}, d.Shown)
+            End Using
+            card = clsSettings.CardsGetCard("Wireless")
+            Assert.Equal("Wireless", card("Name"))
+            Assert.Equal(3, CInt(card("FieldCount")))
+            Assert.Equal("Key", card("Field01"))
+            Assert.Equal(strIcon, card("Icon"))
+            Assert.Equal("Wireless", clsSafe.CategoryList.Rows(0)("CardDefault"))
+
+            ' copy, then delete the copy
+            Click(frm, "Wireless", 5)
+            Using d As New Dialogs(Dialogs.Press(DialogResult.OK))
+                Click(frm, "Wireless (" & intLT.getMessage("lblCopy") & ")", 3)
+                Assert.Equal({intLT.getMessage("msgQ_DeleteCard")}, d.Shown)
+            End Using
+            Assert.Equal({intLT.getMessage("lblStandard"), "Wireless"}, Names(frm))
+
+            ' the standard card: edit and delete do nothing
+            Using d As New Dialogs()
+                Click(frm, intLT.getMessage("lblStandard"), 2)
+                Click(frm, intLT.getMessage("lblStandard"), 3)
+                Assert.Empty(d.Shown)
+            End Using
+            Assert.Equal(2, clsSettings.CardsGetList.Rows.Count)
+        Finally
+            frm.Close()
+            File.Delete(strAppPath & "\icons\" & strIcon & ".ico")
+        End Try
+    End Sub
+
+    ' The card window refuses an empty name and one that exists already, in any case of letters;
+    ' nothing is saved then.
+    <Fact>
+    Public Sub EmptyOrExistingNameIsRefused()
+        NewSettings()
+        NewSafe("B-CardNames")
+        Dim frm As New frm_Cards(TBARTYPE.CANCELOKHELP, "")
+        frm.Show()
+        For Each name As String In {"", intLT.getMessage("lblStandard").ToLower}
+            frm.dtvCards.Items("dtvtxtName").Text = name
+            Using d As New Dialogs(Dialogs.Press(DialogResult.OK))
+                frm.DialogResult = DialogResult.OK
+                frm.Close()
+                Assert.Equal({intLT.getMessage(If(name = "", "msgInf_NoCardName", "msgInf_CardExists"))}, d.Shown)
+            End Using
+            Assert.False(frm.IsDisposed)
+        Next
+        Assert.Equal(1, clsSettings.CardsGetList.Rows.Count)
+        frm.DialogResult = DialogResult.Cancel
+        frm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Taps a cell of the card's row in the list, as the list does.
+    ''' </summary>
+    Private Sub Click(ByVal frm As frm_Choice, ByVal Card As String, ByVal Cell As Integer)
+        For i As Integer = 0 To frm.ladvChoice.DataRows.Count - 1
+            If CStr(frm.ladvChoice.DataRows(i)(1)) = Card Then
+                Raise(frm.ladvChoice, "CellClick", New CellEventArgs(i, Cell, frm.ladvChoice.DataRows(i)))
+                Return
+            End If
+        Next
+        Assert.Fail("no row " & Card)
+    End Sub
+
+    Private Function Names(ByVal frm As frm_Choice) As List(Of String)
+        Dim l As New List(Of String)
+        For i As Integer = 0 To frm.ladvChoice.DataRows.Count - 1
+            l.Add(CStr(frm.ladvChoice.DataRows(i)(1)))
+        Next
+        Return l
+    End Function
+
+End Class
