@@ -125,7 +125,7 @@ Partial Public Class frm_Cards
             If strFieldNames(i) = "" Then strFieldNames(i) = intLT.getMessage("lblField") & " " & (i + 1).ToString
         Next
 
-        Call ShowIcon()
+        Call ShowCardIcon()
 
         bLoading = True
         CType(dtvCards.Items("dtvcbxFields"), ItemComboBox).SelectedIndex = Math.Min(Math.Max(intOldFieldCount, 1), 20) - 1
@@ -134,7 +134,7 @@ Partial Public Class frm_Cards
 
     End Sub
 
-    Private Sub ShowIcon()
+    Private Sub ShowCardIcon()
         If strIcon = "" Then
             dtvCards.Items("dtvlnkIcon").Text = intLT.getMessage("lblNoneOfAvailableIcons")
         Else
@@ -287,7 +287,7 @@ Partial Public Class frm_Cards
             End If
             frmIcons.Dispose()
 
-            Call ShowIcon()
+            Call ShowCardIcon()
         End If
     End Sub
 

@@ -13,6 +13,7 @@ Public Module TestEnv
     ''' The databases' folder, written the program's way (MONO_IOMAP maps it to /tmp/myCodesTests<process id>).
     ''' </summary>
     Public ReadOnly DataDir As String = "\tmp\myCodesTests" & Process.GetCurrentProcess.Id
+    Private bCleanUp As Boolean
 
     Public Sub NewSettings()
         CloseSafe()
@@ -21,6 +22,8 @@ Public Module TestEnv
         If File.Exists(strColorPath) Then File.Delete(strColorPath)
         If Directory.Exists(DataDir) Then Directory.Delete(DataDir, True)
         Directory.CreateDirectory(DataDir)
+        If Not bCleanUp Then AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() Directory.Delete(DataDir, True)
+        bCleanUp = True
         Dim clsFirstRun As New cls_FirstRun(strConfigPath)
         Assert.True(clsFirstRun.FirstRun())
         clsFirstRun.Dispose()
@@ -120,11 +123,8 @@ Public Class Dialogs
             If seen.Contains(f) OrElse Not f.Visible OrElse Not f.Modal Then Continue For
             seen.Add(f)
             Shown.Add(Text(f))
-            If answers.Count > 0 Then
-                answers.Dequeue()(f)
-            Else
-                f.DialogResult = DialogResult.Cancel
-            End If
+            ' Posted, so that the window's Closing (and a message box it shows) runs after this tick.
+            f.BeginInvoke(If(answers.Count > 0, answers.Dequeue(), Press(DialogResult.Cancel)), f)
         Next
     End Sub
 
