@@ -156,7 +156,7 @@ Public Class frm_LogIn
         Select Case MenuID
             Case 0
                 'Database
-                pntLoc = New Drawing.Point(2, Me.Height - 91)
+                pntLoc = New Drawing.Point(2, tbarMain.Top - 91)
                 advL_MenuSys.DataRows.Clear()
                 'Insert Rows
                 Dim row As New Resco.Controls.Row(0, 0, 2)
@@ -183,7 +183,7 @@ Public Class frm_LogIn
                 advL_MenuSys.Width = 164
             Case 1
                 'Program
-                pntLoc = New Drawing.Point(32, Me.Height - 121)
+                pntLoc = New Drawing.Point(32, tbarMain.Top - 121)
                 advL_MenuSys.DataRows.Clear()
                 'Insert Rows
                 Dim row As New Resco.Controls.Row(0, 0, 2)
@@ -207,7 +207,7 @@ Public Class frm_LogIn
                 advL_MenuSys.Height = 121
                 advL_MenuSys.Width = 164
             Case 2
-                pntLoc = New Drawing.Point(88, Me.Height - 91)
+                pntLoc = New Drawing.Point(88, tbarMain.Top - 91)
                 advL_MenuSys.DataRows.Clear()
                 'Insert Rows
                 Dim row As New Resco.Controls.Row(0, 0, 2)
@@ -508,7 +508,7 @@ Public Class frm_LogIn
 #End Region
 
     Private Sub frm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        ' The menu's position was worked out from Me.Height when it opened, so it is hidden before
+        ' The menu's position was worked out from the toolbar's top when it opened, so it is hidden before
         ' the layout changes.
         If Not advL_MenuSys Is Nothing And advL_MenuSys.Visible Then
             advL_MenuSys.Visible = False

@@ -262,10 +262,10 @@ Inherits System.Windows.Forms.Form
       Select Case MenuID
          Case 0
             ' Menu rows are 30 pixels high, so the list is sized to the row count plus a few
-            ' pixels. Five rows give 5 × 30 + 4 = 154, and Y = Me.Height - 154 puts the bottom
-            ' edge at the bottom of the form. The same rule gives 184 for six rows and 91 for
+            ' pixels. Five rows give 5 × 30 + 4 = 154, and Y = tbarMain.Top - 154 puts the bottom
+            ' edge on the toolbar. The same rule gives 184 for six rows and 91 for
             ' three.
-            Dim newLoc As New Point(2, Me.Height - 154)
+            Dim newLoc As New Point(2, tbarMain.Top - 154)
             advL_MenuSys.DataRows.Clear()
 
             Dim myRow As New Resco.Controls.Row(0, 0, 2)
@@ -304,7 +304,7 @@ Inherits System.Windows.Forms.Form
             advL_MenuSys.Width = 124
 
          Case 1
-            Dim newLoc As New Point(32, Me.Height - 184)
+            Dim newLoc As New Point(32, tbarMain.Top - 184)
             advL_MenuSys.DataRows.Clear()
 
             Dim myRow As New Resco.Controls.Row(0, 0, 2)
@@ -349,7 +349,7 @@ Inherits System.Windows.Forms.Form
             advL_MenuSys.Width = 164
 
          Case 2
-            Dim newLoc As New Point(72, Me.Height - 91)
+            Dim newLoc As New Point(72, tbarMain.Top - 91)
             advL_MenuSys.DataRows.Clear()
             Dim myRow As New Resco.Controls.Row(0, 0, 2)
 

@@ -18,6 +18,9 @@ Namespace OpenNETCF.Windows.Forms
             Try
                 If text = "" Then
                     System.Windows.Forms.Clipboard.Clear()
+                    ' Under X11 Clear is a request held until the next message loop; asking the
+                    ' clipboard sends it now, also after Run has ended (Sub Main).
+                    System.Windows.Forms.Clipboard.ContainsText()
                 Else
                     System.Windows.Forms.Clipboard.SetText(text)
                 End If

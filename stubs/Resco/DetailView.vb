@@ -330,6 +330,9 @@ Namespace Resco.Controls
 
         Private m_last As Object = -1
         Private m_style As RescoComboBoxStyle
+        ' A value set through SelectedItem before its entry was added (frm_Choice sets the storage
+        ' of frm_DB before frm_DB's Load adds the entries): selected when that entry is added.
+        Private m_wanted As Object
 
         Public Sub New()
             MyBase.New(New ComboBox)
@@ -378,6 +381,7 @@ Namespace Resco.Controls
 
         Public Sub Add(ByVal entry As Object)
             Combo.Items.Add(entry)
+            If m_wanted IsNot Nothing AndAlso entry IsNot Nothing AndAlso entry.ToString() = m_wanted.ToString() Then SelectedItem = m_wanted
         End Sub
 
         ''' <summary>
@@ -404,7 +408,8 @@ Namespace Resco.Controls
         End Property
 
         ''' <summary>
-        ''' Selects the entry equal to the value (or with the same text); none when there is none.
+        ''' Selects the entry equal to the value (or with the same text); none when there is none, until
+        ''' an entry with its text is added.
         ''' </summary>
         Public Property SelectedItem As Object
             Get
@@ -420,6 +425,7 @@ Namespace Resco.Controls
                         If Combo.Items(i).ToString() = value.ToString() Then found = i : Exit For
                     Next
                 End If
+                m_wanted = If(found < 0, value, Nothing)
                 SelectedIndex = found
             End Set
         End Property

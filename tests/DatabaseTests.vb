@@ -1,0 +1,191 @@
+Imports System.IO
+Imports Resco.Controls
+Imports myCodes
+
+Public Class DatabaseTests
+
+    ' J3: the Select button and Database > Select list the databases; a tap on a name makes it the
+    ' active one; the entry can be renamed (frm_DB) or removed with its file.
+    <Fact>
+    Public Sub SelectRenameAndDeleteDatabases()
+        NewSettings()
+        ' frm_DB takes the storage from the first folder of the path: the databases lie in the
+        ' default storage, under names of this process.
+        Dim strName As String = "A-" & Process.GetCurrentProcess.Id & "-"
+        Dim strFolder As String = "\My Documents" & strFolderData & "\"
+        Try
+            Assert.True(clsSettings.SafeCreate(strName & "One", strFolder & strName & "One." & strExtensionDatabaseUnSafe))
+            Assert.True(clsSettings.SafeCreate(strName & "Two", strFolder & strName & "Two." & strExtensionDatabaseSafe, True, "two-pw"))
+            frmLogIn.LoadActiveDB()
+            Dim dtvDatabase As Item = frmLogIn.dtvLogIn.Items("dtvtxtDatabase")
+            Assert.Equal(strName & "Two", dtvDatabase.Text)
+            Using d As New Dialogs(Sub(f) ClickRow(f, strName & "One", 1))
+                Raise(frmLogIn.cmdSelectDB, "Click", EventArgs.Empty)
+                Assert.Equal({"frm_Choice"}, d.Shown)
+            End Using
+            Assert.Equal(strName & "One", dtvDatabase.Text)
+            Assert.False(frmLogIn.dtvLogIn.Items("dtvtxtPassword").Visible)
+
+            Using d As New Dialogs(
+                Sub(f) Later(f, Sub()
+                                    ClickRow(f, strName & "One", 2)
+                                    ClickRow(f, strName & "Two", 3)
+                                    f.DialogResult = DialogResult.Cancel
+                                End Sub),
+                Sub(f)
+                    Assert.Equal("\My Documents", CType(f, frm_DB).dtvDB.Items("dtvcbxStorage").Text)
+                    CType(f, frm_DB).dtvDB.Items("dtvtxtName").Text = strName & "Uno"
+                    f.DialogResult = DialogResult.OK
+                End Sub,
+                Dialogs.Press(DialogResult.Yes))
+                MenuRow(0, 0)
+                Assert.Equal({"frm_Choice", "frm_DB", intLT.getMessage("msgQ_DeleteDatabaseFile")}, d.Shown)
+            End Using
+            Dim list As DataTable = clsSettings.SafeGetList
+            Assert.Equal(1, list.Rows.Count)
+            Assert.Equal(strName & "Uno", list.Rows(0)("Name"))
+            Assert.Equal(strFolder & strName & "Uno." & strExtensionDatabaseUnSafe, list.Rows(0)("Path"))
+            Assert.True(File.Exists(strFolder & strName & "Uno." & strExtensionDatabaseUnSafe))
+            Assert.False(File.Exists(strFolder & strName & "One." & strExtensionDatabaseUnSafe))
+            Assert.False(File.Exists(strFolder & strName & "Two." & strExtensionDatabaseSafe))
+        Finally
+            For Each strFile As String In Directory.GetFiles(strFolder, strName & "*")
+                File.Delete(strFile)
+            Next
+        End Try
+    End Sub
+
+    ' J4: the New button makes a protected database in the storage chosen and Database > New an
+    ' unprotected one; with two databases listed, both and the chooser's Add refuse with the notice.
+    <Fact>
+    Public Sub NewDatabasesUpToTheUnregisteredLimit()
+        NewSettings()
+        Directory.CreateDirectory(DataDir & strFolderData)
+        Dim notice As String = intLT.getMessage("msgInf_NotRegistered")
+        Using d As New Dialogs(
+            Sub(f) Later(f, Sub()
+                                Dim dtv As DetailView = NewDB(f, "A-Prot")
+                                dtv.Items("dtvtxtPass").Text = "prot-pw"
+                                dtv.Items("dtvtxtPassRep").Text = "prot-px"
+                                f.DialogResult = DialogResult.OK
+                                dtv.Items("dtvtxtPassRep").Text = "prot-pw"
+                                f.DialogResult = DialogResult.OK
+                            End Sub),
+            Dialogs.Press(DialogResult.OK),
+            Sub(f)
+                CType(NewDB(f, "A-Plain").Items("dtvchkSafe"), ItemCheckBox).Checked = False
+                f.DialogResult = DialogResult.OK
+            End Sub,
+            Dialogs.Press(DialogResult.OK), Dialogs.Press(DialogResult.OK),
+            Sub(f) Later(f, Sub()
+                                Raise(CType(f, frm_Choice).cmdAdd, "Click", EventArgs.Empty)
+                                f.DialogResult = DialogResult.Cancel
+                            End Sub))
+            Raise(frmLogIn.cmdAddDB, "Click", EventArgs.Empty)
+            MenuRow(0, 2)
+            Raise(frmLogIn.cmdAddDB, "Click", EventArgs.Empty)
+            MenuRow(0, 2)
+            Raise(frmLogIn.cmdSelectDB, "Click", EventArgs.Empty)
+            Assert.Equal({"frm_DB", intLT.getMessage("msgErr_PasswordsNotIdentical"), "frm_DB", notice, notice, "frm_Choice", notice}, d.Shown)
+        End Using
+        Assert.Equal("A-Plain", frmLogIn.dtvLogIn.Items("dtvtxtDatabase").Text)
+        Dim list As DataTable = clsSettings.SafeGetList
+        Assert.Equal(2, list.Rows.Count)
+        Assert.Equal(DataDir & strFolderData & "\A-Plain." & strExtensionDatabaseUnSafe, list.Rows(0)("Path"))
+        Assert.Equal(0, CInt(list.Rows(0)("Encrypted")))
+        Dim strPath As String = DataDir & strFolderData & "\A-Prot." & strExtensionDatabaseSafe
+        Assert.Equal(strPath, list.Rows(1)("Path"))
+        Dim safe As New cls_SafeDB(strPath, list.Rows(1)("GUID").ToString)
+        Assert.True(safe.SafeOpen("prot-pw"))
+        safe.Dispose()
+    End Sub
+
+    ' frm_DB filled with a name and the test's storage folder.
+    Private Function NewDB(ByVal f As Form, ByVal Name As String) As DetailView
+        Dim dtv As DetailView = CType(f, frm_DB).dtvDB
+        dtv.Items("dtvtxtName").Text = Name
+        CType(dtv.Items("dtvcbxStorage"), ItemComboBox).Add(DataDir)
+        CType(dtv.Items("dtvcbxStorage"), ItemComboBox).SelectedItem = DataDir
+        Return dtv
+    End Function
+
+    ' J5: Database > Open and the chooser's Open stop at the licence check with its notice; behind
+    ' it frm_DBAdd lists the database files of a storage not yet listed and adds the one chosen.
+    <Fact>
+    Public Sub OpenDatabaseStopsAtTheLicenceCheck()
+        NewSettings()
+        Dim strPath As String = DataDir & strFolderData & "\A-Lost." & strExtensionDatabaseSafe
+        Directory.CreateDirectory(DataDir & strFolderData)
+        Assert.True(clsSettings.SafeCreate("A-Lost", strPath, True, "lost-pw"))
+        Dim strID As String = ""
+        clsSettings.SafeGetActive(strPath, False, strID)
+        Assert.True(clsSettings.SafeDelete(strID))
+        Assert.True(clsSettings.SafeCreate("A-Kept", DataDir & strFolderData & "\A-Kept." & strExtensionDatabaseUnSafe))
+        Dim notice As String = intLT.getMessage("msgInf_NotRegistered2")
+        Using d As New Dialogs(Dialogs.Press(DialogResult.OK),
+            Sub(f) Later(f, Sub()
+                                Raise(CType(f, frm_Choice).cmdOpen, "Click", EventArgs.Empty)
+                                f.DialogResult = DialogResult.Cancel
+                            End Sub),
+            Dialogs.Press(DialogResult.OK))
+            MenuRow(0, 1)
+            Raise(frmLogIn.cmdSelectDB, "Click", EventArgs.Empty)
+            Assert.Equal({notice, "frm_Choice", notice}, d.Shown)
+        End Using
+
+        Dim files As Object() = Nothing
+        Using d As New Dialogs(
+            Sub(f) Later(f, Sub()
+                                Dim dtv As DetailView = CType(f, frm_DBAdd).dtvDBAdd
+                                Dim cbxLocation As ItemComboBox = CType(dtv.Items("dtvcbxLocation"), ItemComboBox)
+                                cbxLocation.Add(DataDir & "\none")
+                                cbxLocation.Add(DataDir)
+                                cbxLocation.SelectedItem = DataDir & "\none"
+                                f.DialogResult = DialogResult.OK
+                                cbxLocation.SelectedItem = DataDir
+                                files = CType(dtv.Items("dtvcbxFile"), ItemComboBox).Items
+                                f.DialogResult = DialogResult.OK
+                            End Sub),
+            Dialogs.Press(DialogResult.OK))
+            Dim frm As New frm_DBAdd(TBARTYPE.CANCELOKHELP)
+            Assert.Equal(DialogResult.OK, frm.ShowDialog())
+            frm.Dispose()
+            Assert.Equal({"frm_DBAdd", intLT.getMessage("msgInf_NoFileSelected")}, d.Shown)
+        End Using
+        Assert.Equal({"A-Lost." & strExtensionDatabaseSafe}, files)
+        Dim list As DataTable = clsSettings.SafeGetList
+        list.DefaultView.RowFilter = "Name = 'A-Lost'"
+        Assert.Equal(1, list.DefaultView.Count)
+        Assert.Equal(strPath, list.DefaultView(0)("Path"))
+        Assert.NotEqual(0, CInt(list.DefaultView(0)("Encrypted")))
+    End Sub
+
+    ' A tap on a cell of a database row of frm_Choice, as the list raises it.
+    Private Sub ClickRow(ByVal f As Form, ByVal Name As String, ByVal Cell As Integer)
+        Dim ladv As AdvancedList = CType(f, frm_Choice).ladvChoice
+        For i As Integer = 0 To ladv.DataRows.Count - 1
+            If ladv.DataRows(i)(1).ToString = Name Then
+                Raise(ladv, "CellClick", New CellEventArgs(i, Cell, ladv.DataRows(i)))
+                Return
+            End If
+        Next
+        Assert.True(False, Name & " is not listed")
+    End Sub
+
+    ' Runs an answer that opens windows of its own once the answer has returned, so that Dialogs
+    ' can answer those too.
+    Friend Shared Sub Later(ByVal f As Form, ByVal Answer As Action)
+        f.BeginInvoke(Answer)
+    End Sub
+
+    ' A row of a pop-up menu of the login window: 0 Database, 1 Program, 2 Extras.
+    Friend Shared Sub MenuRow(ByVal Menu As Integer, ByVal Row As Integer)
+        Dim ladv As AdvancedList = frmLogIn.advL_MenuSys
+        ' A second click on the same menu hides its list (the list loses no focus here).
+        Do
+            Raise({frmLogIn.mitDatabase, frmLogIn.mitProgram, frmLogIn.mitExtras}(Menu), "Click", EventArgs.Empty)
+        Loop Until ladv.Text = Menu.ToString
+        Raise(ladv, "CellClick", New CellEventArgs(Row, 1, ladv.DataRows(Row)))
+    End Sub
+
+End Class

@@ -1,0 +1,116 @@
+Imports System.IO
+Imports Resco.Controls
+Imports myCodes
+
+Public Class LogInTests
+
+    ' J2: an unprotected database opens at once; a protected one asks its password.
+    <Fact>
+    Public Sub ProtectedDatabaseOpensOnlyWithItsPassword()
+        NewSettings()
+        LockCount(True)
+        NewSafe("A-Open")
+        CloseSafe()
+        frmLogIn.LoadActiveDB()
+        Using d As New Dialogs(Dialogs.Press(DialogResult.OK))
+            Raise(frmLogIn.cmdLogIn, "Click", EventArgs.Empty)
+            Assert.Equal({"frm_Main"}, d.Shown)
+        End Using
+
+        NewSafe("A-Prot", "right-pw")
+        CloseSafe()
+        frmLogIn.LoadActiveDB()
+        Dim pw As Item = frmLogIn.dtvLogIn.Items("dtvtxtPassword")
+        Assert.True(pw.Visible)
+        Using d As New Dialogs()
+            For Each p As String In {"", "wrong-pw", "right-pw"}
+                pw.Text = p
+                Raise(frmLogIn.cmdLogIn, "Click", EventArgs.Empty)
+            Next
+            Assert.Equal({intLT.getMessage("msgInf_PasswordNotSupplied"), intLT.getMessage("msgErr_WrongPassword"), "frm_Main"}, d.Shown)
+        End Using
+        Assert.Null(clsSafe)
+    End Sub
+
+    ' J2: the password a protected database is made with opens it through cls_SafeDB; no other does.
+    <Fact>
+    Public Sub ProtectedDatabaseKeepsItsPassword()
+        NewSettings()
+        Dim strPath As String = DataDir & "\A-Key." & strExtensionDatabaseSafe
+        Assert.True(clsSettings.SafeCreate("A-Key", strPath, True, "key-1234"))
+        Dim strID As String = ""
+        Assert.Equal("A-Key", clsSettings.SafeGetActive(strPath, False, strID))
+        Dim safe As New cls_SafeDB(strPath, strID)
+        Assert.False(safe.SafeOpen("key-12345"))
+        Assert.False(safe.SafeOpen())
+        Assert.True(safe.SafeOpen("key-1234"))
+        Assert.True(safe.SAFE)
+        Assert.Equal(0, safe.CategoryList.Rows.Count)
+        safe.Dispose()
+    End Sub
+
+    ' J2: in safe mode the third wrong password in a row locks the program for 10 minutes and ends
+    ' it; the next start refuses while the lock lasts.
+    <Fact>
+    Public Sub ThirdWrongPasswordLocksTheProgram()
+        NewSettings()
+        clsSettings.SAFEMODE = True
+        clsSettings.PASSWORD = "settings-pw"
+        Assert.True(clsSettings.SaveSettings())
+        NewSafe("A-Prot", "right-pw")
+        CloseSafe()
+        LockCount(True)
+        Dim wrong As String = intLT.getMessage("msgErr_WrongPassword")
+        Using d As New Dialogs()
+            RunMain(Sub()
+                        For Each p As String In {"wrong-1", "right-pw", "wrong-2", "wrong-3", "wrong-4"}
+                            frmLogIn.dtvLogIn.Items("dtvtxtPassword").Text = p
+                            Raise(frmLogIn.cmdLogIn, "Click", EventArgs.Empty)
+                        Next
+                    End Sub)
+            Assert.Equal({wrong, "frm_Main", wrong, wrong, String.Format(intLT.getMessage("msgSM_Locking"), 10)}, d.Shown)
+        End Using
+        Dim settings As New cls_SettingsDB(strConfigPath)
+        Assert.True(settings.LoadSettings())
+        Assert.InRange(settings.UNLOCKTIME, Now.AddMinutes(9), Now.AddMinutes(10))
+        settings.Dispose()
+
+        Using d As New Dialogs()
+            RunMain(Sub() Assert.True(False, "the login window opened while locked"))
+            Assert.Equal({intLT.getMessage("msgSM_Locked")}, d.Shown)
+        End Using
+    End Sub
+
+End Class
+
+''' <summary>
+''' Runs the program as its start does (Sub Main) with the test's state put aside; Login runs once the
+''' login window shows. Sub Main disposes the settings database it opened.
+''' </summary>
+Friend Module MainRun
+
+    Friend Sub RunMain(ByVal Login As Action)
+        Dim frmBefore As frm_LogIn = frmLogIn
+        Dim clsTimerBefore As cls_IdleTimer = clsIdleTimer
+        clsSettings.Dispose()
+        clsSettings = Nothing
+        frmLogIn = Nothing
+        Dim tmrDrive As New Timer With {.Interval = 100}
+        AddHandler tmrDrive.Tick, Sub()
+                                      If frmLogIn Is Nothing OrElse Not frmLogIn.Visible Then Return
+                                      tmrDrive.Stop()
+                                      Login()
+                                  End Sub
+        tmrDrive.Start()
+        Try
+            modMain.Main()
+        Finally
+            tmrDrive.Dispose()
+            frmLogIn = If(frmBefore.IsDisposed, Nothing, frmBefore)
+            clsIdleTimer = clsTimerBefore
+            clsSettings = New cls_SettingsDB(strConfigPath)
+            clsSettings.LoadSettings()
+        End Try
+    End Sub
+
+End Module
