@@ -14,40 +14,42 @@ Public Class DatabaseTests
         Dim strName As String = "A-" & Process.GetCurrentProcess.Id & "-"
         Dim strFolder As String = "\My Documents" & strFolderData & "\"
         Try
-            Assert.True(clsSettings.SafeCreate(strName & "One", strFolder & strName & "One." & strExtensionDatabaseUnSafe))
-            Assert.True(clsSettings.SafeCreate(strName & "Two", strFolder & strName & "Two." & strExtensionDatabaseSafe, True, "two-pw"))
+            Assert.True(clsSettings.SafeCreate(strName & "Two", strFolder & strName & "Two." & strExtensionDatabaseUnSafe))
+            Assert.True(clsSettings.SafeCreate(strName & "One", strFolder & strName & "One." & strExtensionDatabaseSafe, True, "one-pw"))
             frmLogIn.LoadActiveDB()
             Dim dtvDatabase As Item = frmLogIn.dtvLogIn.Items("dtvtxtDatabase")
-            Assert.Equal(strName & "Two", dtvDatabase.Text)
-            Using d As New Dialogs(Sub(f) ClickRow(f, strName & "One", 1))
+            Assert.Equal(strName & "One", dtvDatabase.Text)
+            Using d As New Dialogs(Sub(f) ClickRow(f, strName & "Two", 1))
                 Raise(frmLogIn.cmdSelectDB, "Click", EventArgs.Empty)
                 Assert.Equal({"frm_Choice"}, d.Shown)
             End Using
-            Assert.Equal(strName & "One", dtvDatabase.Text)
+            Assert.Equal(strName & "Two", dtvDatabase.Text)
             Assert.False(frmLogIn.dtvLogIn.Items("dtvtxtPassword").Visible)
 
+            Dim strStorage As String = ""
             Using d As New Dialogs(
                 Sub(f) Later(f, Sub()
-                                    ClickRow(f, strName & "One", 2)
-                                    ClickRow(f, strName & "Two", 3)
+                                    ClickRow(f, strName & "Two", 2)
+                                    ClickRow(f, strName & "One", 3)
                                     f.DialogResult = DialogResult.Cancel
                                 End Sub),
-                Sub(f)
-                    Assert.Equal("\My Documents", CType(f, frm_DB).dtvDB.Items("dtvcbxStorage").Text)
-                    CType(f, frm_DB).dtvDB.Items("dtvtxtName").Text = strName & "Uno"
-                    f.DialogResult = DialogResult.OK
-                End Sub,
+                Sub(f) Later(f, Sub()
+                                    strStorage = CType(f, frm_DB).dtvDB.Items("dtvcbxStorage").Text
+                                    CType(f, frm_DB).dtvDB.Items("dtvtxtName").Text = strName & "Uno"
+                                    f.DialogResult = DialogResult.OK
+                                End Sub),
                 Dialogs.Press(DialogResult.Yes))
                 MenuRow(0, 0)
                 Assert.Equal({"frm_Choice", "frm_DB", intLT.getMessage("msgQ_DeleteDatabaseFile")}, d.Shown)
             End Using
+            Assert.Equal("\My Documents", strStorage)
             Dim list As DataTable = clsSettings.SafeGetList
             Assert.Equal(1, list.Rows.Count)
             Assert.Equal(strName & "Uno", list.Rows(0)("Name"))
             Assert.Equal(strFolder & strName & "Uno." & strExtensionDatabaseUnSafe, list.Rows(0)("Path"))
             Assert.True(File.Exists(strFolder & strName & "Uno." & strExtensionDatabaseUnSafe))
-            Assert.False(File.Exists(strFolder & strName & "One." & strExtensionDatabaseUnSafe))
-            Assert.False(File.Exists(strFolder & strName & "Two." & strExtensionDatabaseSafe))
+            Assert.False(File.Exists(strFolder & strName & "Two." & strExtensionDatabaseUnSafe))
+            Assert.False(File.Exists(strFolder & strName & "One." & strExtensionDatabaseSafe))
         Finally
             For Each strFile As String In Directory.GetFiles(strFolder, strName & "*")
                 File.Delete(strFile)
@@ -72,10 +74,10 @@ Public Class DatabaseTests
                                 f.DialogResult = DialogResult.OK
                             End Sub),
             Dialogs.Press(DialogResult.OK),
-            Sub(f)
-                CType(NewDB(f, "A-Plain").Items("dtvchkSafe"), ItemCheckBox).Checked = False
-                f.DialogResult = DialogResult.OK
-            End Sub,
+            Sub(f) Later(f, Sub()
+                                CType(NewDB(f, "A-Plain").Items("dtvchkSafe"), ItemCheckBox).Checked = False
+                                f.DialogResult = DialogResult.OK
+                            End Sub),
             Dialogs.Press(DialogResult.OK), Dialogs.Press(DialogResult.OK),
             Sub(f) Later(f, Sub()
                                 Raise(CType(f, frm_Choice).cmdAdd, "Click", EventArgs.Empty)
@@ -101,7 +103,7 @@ Public Class DatabaseTests
     End Sub
 
     ' frm_DB filled with a name and the test's storage folder.
-    Private Function NewDB(ByVal f As Form, ByVal Name As String) As DetailView
+    Friend Shared Function NewDB(ByVal f As Form, ByVal Name As String) As DetailView
         Dim dtv As DetailView = CType(f, frm_DB).dtvDB
         dtv.Items("dtvtxtName").Text = Name
         CType(dtv.Items("dtvcbxStorage"), ItemComboBox).Add(DataDir)
@@ -172,10 +174,18 @@ Public Class DatabaseTests
         Assert.True(False, Name & " is not listed")
     End Sub
 
-    ' Runs an answer that opens windows of its own once the answer has returned, so that Dialogs
-    ' can answer those too.
+    ' Runs an answer once Dialogs' poll has returned, so that Dialogs can answer the windows it opens
+    ' too. An answer that fails closes its window with Cancel (the test then fails on what it finds).
     Friend Shared Sub Later(ByVal f As Form, ByVal Answer As Action)
-        f.BeginInvoke(Answer)
+        f.BeginInvoke(New Action(Sub()
+                                     Try
+                                         Answer()
+                                     Catch ex As Exception
+                                         Console.WriteLine(ex)
+                                         f.DialogResult = DialogResult.Cancel
+                                         f.Hide()
+                                     End Try
+                                 End Sub))
     End Sub
 
     ' A row of a pop-up menu of the login window: 0 Database, 1 Program, 2 Extras.

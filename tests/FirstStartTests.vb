@@ -14,19 +14,16 @@ Public Class FirstStartTests
         Dim blnDone As Boolean
         Using d As New Dialogs(
             Dialogs.Press(DialogResult.OK),
-            Sub(f)
-                CType(CType(f, frm_Settings).dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).SelectedIndex = 0
-                f.DialogResult = DialogResult.OK
-            End Sub,
-            Sub(f)
-                Dim dtv As DetailView = CType(f, frm_DB).dtvDB
-                dtv.Items("dtvtxtName").Text = "A-First"
-                CType(dtv.Items("dtvcbxStorage"), ItemComboBox).Add(DataDir)
-                CType(dtv.Items("dtvcbxStorage"), ItemComboBox).SelectedItem = DataDir
-                dtv.Items("dtvtxtPass").Text = "first-pw"
-                dtv.Items("dtvtxtPassRep").Text = "first-pw"
-                f.DialogResult = DialogResult.OK
-            End Sub,
+            Sub(f) DatabaseTests.Later(f, Sub()
+                                              CType(CType(f, frm_Settings).dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).SelectedIndex = 0
+                                              f.DialogResult = DialogResult.OK
+                                          End Sub),
+            Sub(f) DatabaseTests.Later(f, Sub()
+                                              Dim dtv As DetailView = DatabaseTests.NewDB(f, "A-First")
+                                              dtv.Items("dtvtxtPass").Text = "first-pw"
+                                              dtv.Items("dtvtxtPassRep").Text = "first-pw"
+                                              f.DialogResult = DialogResult.OK
+                                          End Sub),
             Dialogs.Press(DialogResult.OK))
             blnDone = New cls_Assistent().Assistent(frmLogIn.limgSmall)
             Assert.Equal({"frm_Help", "frm_Settings", "frm_DB", "frm_Help"}, d.Shown)

@@ -62,12 +62,12 @@ Public Class LogInTests
         LockCount(True)
         Dim wrong As String = intLT.getMessage("msgErr_WrongPassword")
         Using d As New Dialogs()
-            RunMain(Sub()
-                        For Each p As String In {"wrong-1", "right-pw", "wrong-2", "wrong-3", "wrong-4"}
-                            frmLogIn.dtvLogIn.Items("dtvtxtPassword").Text = p
-                            Raise(frmLogIn.cmdLogIn, "Click", EventArgs.Empty)
-                        Next
-                    End Sub)
+            Assert.True(RunMain(Sub()
+                                    For Each p As String In {"wrong-1", "right-pw", "wrong-2", "wrong-3", "wrong-4"}
+                                        frmLogIn.dtvLogIn.Items("dtvtxtPassword").Text = p
+                                        Raise(frmLogIn.cmdLogIn, "Click", EventArgs.Empty)
+                                    Next
+                                End Sub))
             Assert.Equal({wrong, "frm_Main", wrong, wrong, String.Format(intLT.getMessage("msgSM_Locking"), 10)}, d.Shown)
         End Using
         Dim settings As New cls_SettingsDB(strConfigPath)
@@ -76,20 +76,53 @@ Public Class LogInTests
         settings.Dispose()
 
         Using d As New Dialogs()
-            RunMain(Sub() Assert.True(False, "the login window opened while locked"))
+            Assert.True(RunMain(Nothing))
             Assert.Equal({intLT.getMessage("msgSM_Locked")}, d.Shown)
         End Using
+    End Sub
+
+    ' The pop-up menus of the login window put their rows in with Insert(0, ...), so the list shows
+    ' them reversed; each row, as shown, runs its own action.
+    <Fact>
+    Public Sub MenuRowsRunTheirOwnAction()
+        NewSettings()
+        ' Loaded as the program shows it (its Load fills the toolbar the help rows reset).
+        frmLogIn.Show()
+        Dim shown As New List(Of String)
+        Try
+            Using d As New Dialogs()
+                For Each r In {(0, 0, "mitDatabaseSelect", "frm_Choice"),
+                               (0, 1, "mitDatabaseOpen", intLT.getMessage("msgInf_NotRegistered2")),
+                               (0, 2, "mitDatabaseNew", "frm_DB"),
+                               (1, 0, "mitProgramSettings", "frm_Settings"),
+                               (1, 1, "mitDatabaseMaintenance", "frm_Maintenance"),
+                               (1, 2, "mitProgramCardImEx", "frm_CardImEx"),
+                               (2, 0, "mitExtrasFirstSteps", "frm_Help"),
+                               (2, 1, "mitExtrasColor", "frm_pWColorSelector"),
+                               (2, 2, "mitExtrasRegister", "frm_Info")}
+                    DatabaseTests.MenuRow(r.Item1, r.Item2)
+                    Assert.Equal(intLT.getMessage(r.Item3), frmLogIn.advL_MenuSys.DataRows(r.Item2)(1))
+                    shown.Add(r.Item4)
+                Next
+                Assert.Equal(shown, d.Shown)
+            End Using
+        Finally
+            frmLogIn.Close()
+            frmLogIn = Nothing
+        End Try
     End Sub
 
 End Class
 
 ''' <summary>
 ''' Runs the program as its start does (Sub Main) with the test's state put aside; Login runs once the
-''' login window shows. Sub Main disposes the settings database it opened.
+''' login window shows. True when the program ended by itself (else it is ended after Login). Sub
+''' Main disposes the settings database it opened.
 ''' </summary>
 Friend Module MainRun
 
-    Friend Sub RunMain(ByVal Login As Action)
+    Friend Function RunMain(ByVal Login As Action) As Boolean
+        Dim blnEnded As Boolean = True
         Dim frmBefore As frm_LogIn = frmLogIn
         Dim clsTimerBefore As cls_IdleTimer = clsIdleTimer
         clsSettings.Dispose()
@@ -100,6 +133,8 @@ Friend Module MainRun
                                       If frmLogIn Is Nothing OrElse Not frmLogIn.Visible Then Return
                                       tmrDrive.Stop()
                                       Login()
+                                      blnEnded = frmLogIn.IsDisposed
+                                      If Not blnEnded Then Application.Exit()
                                   End Sub
         tmrDrive.Start()
         Try
@@ -111,6 +146,7 @@ Friend Module MainRun
             clsSettings = New cls_SettingsDB(strConfigPath)
             clsSettings.LoadSettings()
         End Try
-    End Sub
+        Return blnEnded
+    End Function
 
 End Module
