@@ -106,9 +106,11 @@ again3:
     Private Function ExitAssistent() As Boolean
         Dim strFile As String
         ' Reads the active database path while clsSettings is still usable; it is disposed before
-        ' that file and the configuration are deleted.
+        ' that file and the configuration are deleted, and dropped so that Sub Main does not
+        ' dispose it again after Run.
         clsSettings.SafeGetActive(strFile, False, "")
         clsSettings.Dispose()
+        clsSettings = Nothing
         If System.IO.File.Exists(strFile) Then System.IO.File.Delete(strFile)
         If System.IO.File.Exists(strConfigPath) Then System.IO.File.Delete(strConfigPath)
         Windows.Forms.Application.Exit()

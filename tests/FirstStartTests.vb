@@ -65,6 +65,25 @@ Public Class FirstStartTests
         Assert.Equal(samples, categories)
     End Sub
 
+    ' J1: leaving the assistant removes the settings made so far and ends the program without an
+    ' error; the next start begins anew.
+    <Fact>
+    Public Sub LeavingTheAssistantEndsTheProgramCleanly()
+        NewSettings()
+        Dim strErrorLog As String = strAppPath & "\myCodes.err"
+        Dim lngErrors As Long = If(File.Exists(strErrorLog), New FileInfo(strErrorLog).Length, 0)
+        Try
+            Using d As New Dialogs(Dialogs.Press(DialogResult.OK), Dialogs.Press(DialogResult.Cancel), Dialogs.Press(DialogResult.Yes))
+                Assert.True(RunMain(Nothing, True))
+                Assert.Equal({"frm_Help", "frm_Settings", intLT.getMessage("msgQ_ExitAssistent")}, d.Shown)
+            End Using
+        Finally
+            boolFirstRun = False
+        End Try
+        Assert.False(File.Exists(strConfigPath))
+        Assert.Equal(lngErrors, If(File.Exists(strErrorLog), New FileInfo(strErrorLog).Length, 0))
+    End Sub
+
     ' The Name of each entry of a sample file of the program's folder.
     Private Function SampleNames(ByVal FileName As String) As List(Of String)
         Dim ds As New DataSet

@@ -117,20 +117,21 @@ End Class
 ''' <summary>
 ''' Runs the program as its start does (Sub Main) with the test's state put aside; Login runs once the
 ''' login window shows. True when the program ended by itself (else it is ended after Login). Sub
-''' Main disposes the settings database it opened.
+''' Main disposes the settings database it opened. FirstStart: without the settings database.
 ''' </summary>
 Friend Module MainRun
 
-    Friend Function RunMain(ByVal Login As Action) As Boolean
+    Friend Function RunMain(ByVal Login As Action, Optional ByVal FirstStart As Boolean = False) As Boolean
         Dim blnEnded As Boolean = True
         Dim frmBefore As frm_LogIn = frmLogIn
         Dim clsTimerBefore As cls_IdleTimer = clsIdleTimer
         clsSettings.Dispose()
         clsSettings = Nothing
+        If FirstStart Then IO.File.Delete(strConfigPath)
         frmLogIn = Nothing
         Dim tmrDrive As New Timer With {.Interval = 100}
         AddHandler tmrDrive.Tick, Sub()
-                                      If frmLogIn Is Nothing OrElse Not frmLogIn.Visible Then Return
+                                      If Login Is Nothing OrElse frmLogIn Is Nothing OrElse Not frmLogIn.Visible Then Return
                                       tmrDrive.Stop()
                                       Login()
                                       blnEnded = frmLogIn.IsDisposed
@@ -140,11 +141,15 @@ Friend Module MainRun
         Try
             modMain.Main()
         Finally
+            ' Takes a quit request that a Run ended early has left (the assistant left while loading).
+            Application.DoEvents()
             tmrDrive.Dispose()
             frmLogIn = If(frmBefore.IsDisposed, Nothing, frmBefore)
             clsIdleTimer = clsTimerBefore
-            clsSettings = New cls_SettingsDB(strConfigPath)
-            clsSettings.LoadSettings()
+            If IO.File.Exists(strConfigPath) Then
+                clsSettings = New cls_SettingsDB(strConfigPath)
+                clsSettings.LoadSettings()
+            End If
         End Try
         Return blnEnded
     End Function

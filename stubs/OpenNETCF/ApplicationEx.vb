@@ -16,7 +16,12 @@ Namespace OpenNETCF.Windows.Forms
         ''' Blocks until Application.Exit is called or mainForm closes.
         ''' </summary>
         Public Shared Sub Run(ByVal mainForm As System.Windows.Forms.Form)
-            System.Windows.Forms.Application.Run(mainForm)
+            Try
+                System.Windows.Forms.Application.Run(mainForm)
+            Catch ex As NullReferenceException When mainForm.IsDisposed
+                ' Mono's Run fails on a main form that Application.Exit closed while it loaded (the
+                ' first-run assistant left): the program has ended, as Run returns on the handheld.
+            End Try
         End Sub
 
         ''' <summary>
