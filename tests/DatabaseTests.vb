@@ -102,15 +102,6 @@ Public Class DatabaseTests
         safe.Dispose()
     End Sub
 
-    ' frm_DB filled with a name and the test's storage folder.
-    Friend Shared Function NewDB(ByVal f As Form, ByVal Name As String) As DetailView
-        Dim dtv As DetailView = CType(f, frm_DB).dtvDB
-        dtv.Items("dtvtxtName").Text = Name
-        CType(dtv.Items("dtvcbxStorage"), ItemComboBox).Add(DataDir)
-        CType(dtv.Items("dtvcbxStorage"), ItemComboBox).SelectedItem = DataDir
-        Return dtv
-    End Function
-
     ' J5: Database > Open and the chooser's Open stop at the licence check with its notice; behind
     ' it frm_DBAdd lists the database files of a storage not yet listed and adds the one chosen.
     <Fact>
@@ -172,30 +163,6 @@ Public Class DatabaseTests
             End If
         Next
         Assert.True(False, Name & " is not listed")
-    End Sub
-
-    ' Runs an answer once Dialogs' poll has returned, so that Dialogs can answer the windows it opens
-    ' too. An answer that fails closes its window with Cancel (the test then fails on what it finds).
-    Friend Shared Sub Later(ByVal f As Form, ByVal Answer As Action)
-        f.BeginInvoke(New Action(Sub()
-                                     Try
-                                         Answer()
-                                     Catch ex As Exception
-                                         Console.WriteLine(ex)
-                                         f.DialogResult = DialogResult.Cancel
-                                         f.Hide()
-                                     End Try
-                                 End Sub))
-    End Sub
-
-    ' A row of a pop-up menu of the login window: 0 Database, 1 Program, 2 Extras.
-    Friend Shared Sub MenuRow(ByVal Menu As Integer, ByVal Row As Integer)
-        Dim ladv As AdvancedList = frmLogIn.advL_MenuSys
-        ' A second click on the same menu hides its list (the list loses no focus here).
-        Do
-            Raise({frmLogIn.mitDatabase, frmLogIn.mitProgram, frmLogIn.mitExtras}(Menu), "Click", EventArgs.Empty)
-        Loop Until ladv.Text = Menu.ToString
-        Raise(ladv, "CellClick", New CellEventArgs(Row, 1, ladv.DataRows(Row)))
     End Sub
 
 End Class

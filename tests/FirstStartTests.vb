@@ -14,12 +14,12 @@ Public Class FirstStartTests
         Dim blnDone As Boolean
         Using d As New Dialogs(
             Dialogs.Press(DialogResult.OK),
-            Sub(f) DatabaseTests.Later(f, Sub()
+            Sub(f) Later(f, Sub()
                                               CType(CType(f, frm_Settings).dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).SelectedIndex = 0
                                               f.DialogResult = DialogResult.OK
                                           End Sub),
-            Sub(f) DatabaseTests.Later(f, Sub()
-                                              Dim dtv As DetailView = DatabaseTests.NewDB(f, "A-First")
+            Sub(f) Later(f, Sub()
+                                              Dim dtv As DetailView = NewDB(f, "A-First")
                                               dtv.Items("dtvtxtPass").Text = "first-pw"
                                               dtv.Items("dtvtxtPassRep").Text = "first-pw"
                                               f.DialogResult = DialogResult.OK

@@ -100,7 +100,7 @@ Public Class LogInTests
                                (2, 0, "mitExtrasFirstSteps", "frm_Help"),
                                (2, 1, "mitExtrasColor", "frm_pWColorSelector"),
                                (2, 2, "mitExtrasRegister", "frm_Info")}
-                    DatabaseTests.MenuRow(r.Item1, r.Item2)
+                    MenuRow(r.Item1, r.Item2)
                     Assert.Equal(intLT.getMessage(r.Item3), frmLogIn.advL_MenuSys.DataRows(r.Item2)(1))
                     shown.Add(r.Item4)
                 Next
@@ -115,11 +115,11 @@ Public Class LogInTests
 End Class
 
 ''' <summary>
-''' Runs the program as its start does (Sub Main) with the test's state put aside; Login runs once the
-''' login window shows. True when the program ended by itself (else it is ended after Login). Sub
+''' Steps the job tests share. RunMain runs the program as its start does (Sub Main) with the test's
+''' state put aside; Login runs once the login window shows. True when the program ended by itself (else it is ended after Login). Sub
 ''' Main disposes the settings database it opened. FirstStart: without the settings database.
 ''' </summary>
-Friend Module MainRun
+Friend Module JobSteps
 
     Friend Function RunMain(ByVal Login As Action, Optional ByVal FirstStart As Boolean = False) As Boolean
         Dim blnEnded As Boolean = True
@@ -127,7 +127,7 @@ Friend Module MainRun
         Dim clsTimerBefore As cls_IdleTimer = clsIdleTimer
         clsSettings.Dispose()
         clsSettings = Nothing
-        If FirstStart Then IO.File.Delete(strConfigPath)
+        If FirstStart Then File.Delete(strConfigPath)
         frmLogIn = Nothing
         Dim tmrDrive As New Timer With {.Interval = 100}
         AddHandler tmrDrive.Tick, Sub()
@@ -146,12 +146,45 @@ Friend Module MainRun
             tmrDrive.Dispose()
             frmLogIn = If(frmBefore.IsDisposed, Nothing, frmBefore)
             clsIdleTimer = clsTimerBefore
-            If IO.File.Exists(strConfigPath) Then
+            If File.Exists(strConfigPath) Then
                 clsSettings = New cls_SettingsDB(strConfigPath)
                 clsSettings.LoadSettings()
             End If
         End Try
         Return blnEnded
     End Function
+
+    ' frm_DB filled with a name and the test's storage folder.
+    Friend Function NewDB(ByVal f As Form, ByVal Name As String) As DetailView
+        Dim dtv As DetailView = CType(f, frm_DB).dtvDB
+        dtv.Items("dtvtxtName").Text = Name
+        CType(dtv.Items("dtvcbxStorage"), ItemComboBox).Add(DataDir)
+        CType(dtv.Items("dtvcbxStorage"), ItemComboBox).SelectedItem = DataDir
+        Return dtv
+    End Function
+
+    ' Runs an answer once Dialogs' poll has returned, so that Dialogs can answer the windows it opens
+    ' too. An answer that fails closes its window with Cancel (the test then fails on what it finds).
+    Friend Sub Later(ByVal f As Form, ByVal Answer As Action)
+        f.BeginInvoke(New Action(Sub()
+                                     Try
+                                         Answer()
+                                     Catch ex As Exception
+                                         Console.WriteLine(ex)
+                                         f.DialogResult = DialogResult.Cancel
+                                         f.Hide()
+                                     End Try
+                                 End Sub))
+    End Sub
+
+    ' A row of a pop-up menu of the login window: 0 Database, 1 Program, 2 Extras.
+    Friend Sub MenuRow(ByVal Menu As Integer, ByVal Row As Integer)
+        Dim ladv As AdvancedList = frmLogIn.advL_MenuSys
+        Dim mit As MenuItem = {frmLogIn.mitDatabase, frmLogIn.mitProgram, frmLogIn.mitExtras}(Menu)
+        Raise(mit, "Click", EventArgs.Empty)
+        ' A second click on the same menu hides its list (the list loses no focus here).
+        If ladv.Text <> Menu.ToString Then Raise(mit, "Click", EventArgs.Empty)
+        Raise(ladv, "CellClick", New CellEventArgs(Row, 1, ladv.DataRows(Row)))
+    End Sub
 
 End Module

@@ -31,7 +31,7 @@ Public Class QuitTests
                                         texts.Add(Clipboard.GetClipboardText())
                                     Next
                                     Clipboard.SetClipboardText("login-quit")
-                                    DatabaseTests.MenuRow(1, 3)
+                                    MenuRow(1, 3)
                                 End Sub))
             Assert.Equal({"frm_Main", "frm_Main"}, d.Shown)
         End Using

@@ -9,7 +9,7 @@ Public Class RegisterTests
         NewSettings()
         Dim strVersion As String = "", strOwner As String = ""
         Using d As New Dialogs(
-            Sub(f) DatabaseTests.Later(f, Sub()
+            Sub(f) Later(f, Sub()
                                               Dim frm As frm_Info = CType(f, frm_Info)
                                               strVersion = frm.lblVersNr.Text
                                               strOwner = frm.lblOwnerName.Text
@@ -19,7 +19,7 @@ Public Class RegisterTests
                                               f.DialogResult = DialogResult.Cancel
                                           End Sub),
             Dialogs.Press(DialogResult.OK), Dialogs.Press(DialogResult.OK))
-            DatabaseTests.MenuRow(2, 2)
+            MenuRow(2, 2)
             Assert.Equal({"frm_Info", intLT.getMessage("msgInf_NoLicenseKey"), intLT.getMessage("msgErr_WrongLicense")}, d.Shown)
         End Using
         Assert.Equal(intLT.getMessage("mitExtrasRegister"), frmLogIn.advL_MenuSys.DataRows(2)(1))

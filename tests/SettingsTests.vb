@@ -10,7 +10,7 @@ Public Class SettingsTests
         NewSettings()
         LockCount(True)
         Using d As New Dialogs(
-            Sub(f) DatabaseTests.Later(f, Sub()
+            Sub(f) Later(f, Sub()
                                               Dim dtv As DetailView = CType(f, frm_Settings).dtvSettings
                                               CType(dtv.Items("dtvchkSafeMode"), ItemCheckBox).Checked = True
                                               dtv.Items("dtvtxtPass").Text = "set-pw1"
@@ -23,7 +23,7 @@ Public Class SettingsTests
                                               f.DialogResult = DialogResult.OK
                                           End Sub),
             Dialogs.Press(DialogResult.OK))
-            DatabaseTests.MenuRow(1, 0)
+            MenuRow(1, 0)
             Assert.Equal({"frm_Settings", intLT.getMessage("msgErr_PasswordsNotIdentical")}, d.Shown)
         End Using
         Assert.Equal(3600, clsIdleTimer.INTERVAL)
@@ -38,7 +38,7 @@ Public Class SettingsTests
 
         Dim blnHidden, blnShown As Boolean
         Using d As New Dialogs(
-            Sub(f) DatabaseTests.Later(f, Sub()
+            Sub(f) Later(f, Sub()
                                               Dim frm As frm_Settings = CType(f, frm_Settings)
                                               blnHidden = Not frm.dtvSettings.Visible
                                               frm.dtvSafeMode.Items("dtvtxtPass").Text = "set-pw2"
@@ -51,7 +51,7 @@ Public Class SettingsTests
                                               f.DialogResult = DialogResult.OK
                                           End Sub),
             Dialogs.Press(DialogResult.OK))
-            DatabaseTests.MenuRow(1, 0)
+            MenuRow(1, 0)
             Assert.Equal({"frm_Settings", intLT.getMessage("msgErr_WrongPassword")}, d.Shown)
         End Using
         Assert.True(blnHidden)
