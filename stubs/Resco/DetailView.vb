@@ -331,7 +331,8 @@ Namespace Resco.Controls
         Private m_last As Object = -1
         Private m_style As RescoComboBoxStyle
         ' A value set through SelectedItem before its entry was added (frm_Choice sets the storage
-        ' of frm_DB before frm_DB's Load adds the entries): selected when that entry is added.
+        ' of frm_DB before frm_DB's Load adds the entries): selected when that entry is added,
+        ' unless the entries are cleared or another one is selected first.
         Private m_wanted As Object
 
         Public Sub New()
@@ -388,6 +389,7 @@ Namespace Resco.Controls
         ''' Leaves no entries, SelectedIndex -1 and Text "".
         ''' </summary>
         Public Sub Clear()
+            m_wanted = Nothing
             Combo.Items.Clear()
             Combo.Text = ""
             CheckChanged(m_last, Combo.SelectedIndex)
@@ -402,6 +404,7 @@ Namespace Resco.Controls
             End Get
             Set(ByVal value As Integer)
                 If value < -1 OrElse value >= Combo.Items.Count Then value = -1
+                m_wanted = Nothing
                 Combo.SelectedIndex = value
                 CheckChanged(m_last, Combo.SelectedIndex)
             End Set
@@ -425,8 +428,8 @@ Namespace Resco.Controls
                         If Combo.Items(i).ToString() = value.ToString() Then found = i : Exit For
                     Next
                 End If
-                m_wanted = If(found < 0, value, Nothing)
                 SelectedIndex = found
+                m_wanted = If(found < 0, value, Nothing)
             End Set
         End Property
 
