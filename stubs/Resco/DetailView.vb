@@ -330,6 +330,10 @@ Namespace Resco.Controls
 
         Private m_last As Object = -1
         Private m_style As RescoComboBoxStyle
+        ' A value set through SelectedItem before its entry was added (frm_Choice sets the storage
+        ' of frm_DB before frm_DB's Load adds the entries): selected when that entry is added,
+        ' unless the entries are cleared or another one is selected first.
+        Private m_wanted As Object
 
         Public Sub New()
             MyBase.New(New ComboBox)
@@ -378,12 +382,14 @@ Namespace Resco.Controls
 
         Public Sub Add(ByVal entry As Object)
             Combo.Items.Add(entry)
+            If m_wanted IsNot Nothing AndAlso entry IsNot Nothing AndAlso entry.ToString() = m_wanted.ToString() Then SelectedItem = m_wanted
         End Sub
 
         ''' <summary>
         ''' Leaves no entries, SelectedIndex -1 and Text "".
         ''' </summary>
         Public Sub Clear()
+            m_wanted = Nothing
             Combo.Items.Clear()
             Combo.Text = ""
             CheckChanged(m_last, Combo.SelectedIndex)
@@ -398,13 +404,15 @@ Namespace Resco.Controls
             End Get
             Set(ByVal value As Integer)
                 If value < -1 OrElse value >= Combo.Items.Count Then value = -1
+                m_wanted = Nothing
                 Combo.SelectedIndex = value
                 CheckChanged(m_last, Combo.SelectedIndex)
             End Set
         End Property
 
         ''' <summary>
-        ''' Selects the entry equal to the value (or with the same text); none when there is none.
+        ''' Selects the entry equal to the value (or with the same text); none when there is none, until
+        ''' an entry with its text is added.
         ''' </summary>
         Public Property SelectedItem As Object
             Get
@@ -421,6 +429,7 @@ Namespace Resco.Controls
                     Next
                 End If
                 SelectedIndex = found
+                m_wanted = If(found < 0, value, Nothing)
             End Set
         End Property
 
