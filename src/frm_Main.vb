@@ -63,6 +63,9 @@ Inherits System.Windows.Forms.Form
 
       Cursor.Current = Cursors.WaitCursor
 
+      ' The events are Shared and this window is opened again at each log in: one handler each.
+      RemoveHandler cls_IdleTimer.AppTimeout, AddressOf TimeOut
+      RemoveHandler cls_IdleTimer.StandBy, AddressOf StandByLeft
       AddHandler cls_IdleTimer.AppTimeout, AddressOf TimeOut
       AddHandler cls_IdleTimer.StandBy, AddressOf StandByLeft
 
@@ -940,7 +943,7 @@ Inherits System.Windows.Forms.Form
       If Not ItemData("Card") = "" Then
          CardData = clsSettings.CardsGetCard(ItemData("Card"))
       Else
-         CardData = clsSettings.CardsGetCard(ItemData(intLT.getMessage("lblStandard")))
+         CardData = clsSettings.CardsGetCard(intLT.getMessage("lblStandard"))
       End If
       Dim intRowAdd As Integer = 1
 
@@ -1001,7 +1004,7 @@ Inherits System.Windows.Forms.Form
       If Not ItemData("Card") = "" Then
          CardData = clsSettings.CardsGetCard(ItemData("Card"))
       Else
-         CardData = clsSettings.CardsGetCard(ItemData(intLT.getMessage("lblStandard")))
+         CardData = clsSettings.CardsGetCard(intLT.getMessage("lblStandard"))
       End If
 
       frmDetails = New Global.myCodes.frm_Details(ItemData, CardData)
