@@ -16,7 +16,11 @@ Namespace OpenNETCF.Windows.Forms
         ''' Blocks until Application.Exit is called or mainForm closes.
         ''' </summary>
         Public Shared Sub Run(ByVal mainForm As System.Windows.Forms.Form)
-            System.Windows.Forms.Application.Run(mainForm)
+            Dim context As New System.Windows.Forms.ApplicationContext(mainForm)
+            Dim quit As New QuitFilter(context)
+            System.Windows.Forms.Application.AddMessageFilter(quit)
+            System.Windows.Forms.Application.Run(context)
+            System.Windows.Forms.Application.RemoveMessageFilter(quit)
         End Sub
 
         ''' <summary>
@@ -40,6 +44,36 @@ Namespace OpenNETCF.Windows.Forms
                 Dim ceMessage As New Microsoft.WindowsCE.Forms.Message
                 ceMessage.Msg = m.Msg
                 Return mFilter.PreFilterMessage(ceMessage)
+            End Function
+        End Class
+
+        ''' <summary>
+        ''' Application.Exit called in a modal dialog disposes the main form, but a dialog that
+        ''' refuses to close keeps its message loop, and the quit message of the disposed main form
+        ''' reaches no loop (Mono). Once the main form is disposed, the open dialogs are hidden,
+        ''' innermost first, so their loops end; then the main loop is ended.
+        ''' </summary>
+        Private Class QuitFilter
+            Implements System.Windows.Forms.IMessageFilter
+
+            Private mContext As System.Windows.Forms.ApplicationContext
+
+            Public Sub New(ByVal context As System.Windows.Forms.ApplicationContext)
+                mContext = context
+            End Sub
+
+            Public Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements System.Windows.Forms.IMessageFilter.PreFilterMessage
+                If mContext.MainForm Is Nothing OrElse Not mContext.MainForm.IsDisposed Then Return False
+                Dim forms As System.Windows.Forms.FormCollection = System.Windows.Forms.Application.OpenForms
+                For i As Integer = forms.Count - 1 To 0 Step -1
+                    If forms(i).Modal AndAlso forms(i).Visible Then
+                        forms(i).Hide()
+                        Return False
+                    End If
+                Next
+                mContext.MainForm = Nothing
+                System.Windows.Forms.Application.ExitThread()
+                Return True
             End Function
         End Class
 
