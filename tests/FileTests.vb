@@ -115,12 +115,4 @@ Public Class FileTests
         frm.Close()
     End Sub
 
-    ''' <summary>
-    ''' Runs the action once the modal window's own loop is running, so that a window it opens in
-    ''' turn is answered by the next Dialogs answer.
-    ''' </summary>
-    Friend Shared Sub Later(ByVal f As Form, ByVal Action As Action)
-        f.BeginInvoke(Action)
-    End Sub
-
 End Class

@@ -18,7 +18,7 @@ Public Class TANListTests
                 Dim list As frm_TANList = CType(f, frm_TANList)
                 list.dtvTANList.Items("dtvtxtName").Text = "Bank"
                 list.dtvTANList.Items("dtvtxtListID").Text = "17"
-                FileTests.Later(f, Sub()
+                Later(f, Sub()
                                        Raise(list.dtvTANList, "ItemClick", New ItemEventArgs(list.dtvTANList.Items("dtvlnkTANs")))
                                        f.DialogResult = DialogResult.OK
                                    End Sub)
@@ -94,7 +94,7 @@ Public Class TANListTests
             Sub(f)
                 Dim list As frm_TANList = CType(f, frm_TANList)
                 list.dtvTANList.Items("dtvtxtAccount").Text = "DE12"
-                FileTests.Later(f, Sub()
+                Later(f, Sub()
                                        Raise(list.dtvTANList, "ItemClick", New ItemEventArgs(list.dtvTANList.Items("dtvlnkTANs")))
                                        f.DialogResult = DialogResult.OK
                                    End Sub)
