@@ -17,7 +17,11 @@ Public Module TestEnv
 
     Public Sub NewSettings()
         CloseSafe()
-        If clsSettings IsNot Nothing Then clsSettings.Dispose()
+        ' A run of Sub Main leaves its settings disposed; a second Dispose of them throws.
+        Try
+            If clsSettings IsNot Nothing Then clsSettings.Dispose()
+        Catch ex As NullReferenceException
+        End Try
         If File.Exists(strConfigPath) Then File.Delete(strConfigPath)
         If File.Exists(strColorPath) Then File.Delete(strColorPath)
         If Directory.Exists(DataDir) Then Directory.Delete(DataDir, True)
@@ -32,7 +36,7 @@ Public Module TestEnv
         clsSettings.SOUND = False
         GetColors()
         If clsIdleTimer Is Nothing Then clsIdleTimer = New cls_IdleTimer(clsSettings.IDLESECS)
-        If frmLogIn Is Nothing Then frmLogIn = New frm_LogIn
+        If frmLogIn Is Nothing OrElse frmLogIn.IsDisposed Then frmLogIn = New frm_LogIn
         With frmLogIn
             .strarrIcons = New int_pW_Helper().LoadIcons(.limgIcons, .limgSmall.Images(23), .htIcons)
         End With
