@@ -55,7 +55,7 @@ Public Class CardsTests
                     CType(c.dtvCards.Items("dtvcbxFields"), ItemComboBox).SelectedIndex = 2
                     c.DialogResult = DialogResult.OK
                 End Sub)
-                Click(frm, "Wifi", 2)
+                ClickCell(frm.ladvChoice, RowOf(frm.ladvChoice, 1, "Wifi"), 2)
                 Assert.Equal({"frm_Cards"}, d.Shown)
             End Using
             card = clsSettings.CardsGetCard("Wireless")
@@ -66,17 +66,17 @@ Public Class CardsTests
             Assert.Equal("Wireless", clsSafe.CategoryList.Rows(0)("CardDefault"))
 
             ' copy, then delete the copy
-            Click(frm, "Wireless", 5)
+            ClickCell(frm.ladvChoice, RowOf(frm.ladvChoice, 1, "Wireless"), 5)
             Using d As New Dialogs(Dialogs.Press(DialogResult.OK))
-                Click(frm, "Wireless (" & intLT.getMessage("lblCopy") & ")", 3)
+                ClickCell(frm.ladvChoice, RowOf(frm.ladvChoice, 1, "Wireless (" & intLT.getMessage("lblCopy") & ")"), 3)
                 Assert.Equal({intLT.getMessage("msgQ_DeleteCard")}, d.Shown)
             End Using
             Assert.Equal({intLT.getMessage("lblStandard"), "Wireless"}, Names(frm))
 
             ' the standard card: edit and delete do nothing
             Using d As New Dialogs()
-                Click(frm, intLT.getMessage("lblStandard"), 2)
-                Click(frm, intLT.getMessage("lblStandard"), 3)
+                ClickCell(frm.ladvChoice, RowOf(frm.ladvChoice, 1, intLT.getMessage("lblStandard")), 2)
+                ClickCell(frm.ladvChoice, RowOf(frm.ladvChoice, 1, intLT.getMessage("lblStandard")), 3)
                 Assert.Empty(d.Shown)
             End Using
             Assert.Equal(2, clsSettings.CardsGetList.Rows.Count)
@@ -106,19 +106,6 @@ Public Class CardsTests
         Assert.Equal(1, clsSettings.CardsGetList.Rows.Count)
         frm.DialogResult = DialogResult.Cancel
         frm.Close()
-    End Sub
-
-    ''' <summary>
-    ''' Taps a cell of the card's row in the list, as the list does.
-    ''' </summary>
-    Private Sub Click(ByVal frm As frm_Choice, ByVal Card As String, ByVal Cell As Integer)
-        For i As Integer = 0 To frm.ladvChoice.DataRows.Count - 1
-            If CStr(frm.ladvChoice.DataRows(i)(1)) = Card Then
-                Raise(frm.ladvChoice, "CellClick", New CellEventArgs(i, Cell, frm.ladvChoice.DataRows(i)))
-                Return
-            End If
-        Next
-        Assert.Fail("no row " & Card)
     End Sub
 
     Private Function Names(ByVal frm As frm_Choice) As List(Of String)

@@ -14,12 +14,13 @@ Friend Module ListHelpers
     End Sub
 
     ''' <summary>
-    ''' The index of the first row whose column holds the text; -1 for none.
+    ''' The index of the first row whose column holds the text; the test fails when there is none.
     ''' </summary>
     Public Function RowOf(ByVal List As AdvancedList, ByVal Column As Integer, ByVal Text As String) As Integer
         For i As Integer = 0 To List.DataRows.Count - 1
             If CStr(List.DataRows(i)(Column)) = Text Then Return i
         Next
+        Assert.Fail(Text & " is not listed")
         Return -1
     End Function
 

@@ -19,7 +19,7 @@ Public Class DatabaseTests
             frmLogIn.LoadActiveDB()
             Dim dtvDatabase As Item = frmLogIn.dtvLogIn.Items("dtvtxtDatabase")
             Assert.Equal(strName & "One", dtvDatabase.Text)
-            Using d As New Dialogs(Sub(f) ClickRow(f, strName & "Two", 1))
+            Using d As New Dialogs(Sub(f) ClickCell(CType(f, frm_Choice).ladvChoice, RowOf(CType(f, frm_Choice).ladvChoice, 1, strName & "Two"), 1))
                 Raise(frmLogIn.cmdSelectDB, "Click", EventArgs.Empty)
                 Assert.Equal({"frm_Choice"}, d.Shown)
             End Using
@@ -29,8 +29,8 @@ Public Class DatabaseTests
             Dim strStorage As String = ""
             Using d As New Dialogs(
                 Sub(f) Later(f, Sub()
-                                    ClickRow(f, strName & "Two", 2)
-                                    ClickRow(f, strName & "One", 3)
+                                    ClickCell(CType(f, frm_Choice).ladvChoice, RowOf(CType(f, frm_Choice).ladvChoice, 1, strName & "Two"), 2)
+                                    ClickCell(CType(f, frm_Choice).ladvChoice, RowOf(CType(f, frm_Choice).ladvChoice, 1, strName & "One"), 3)
                                     f.DialogResult = DialogResult.Cancel
                                 End Sub),
                 Sub(f) Later(f, Sub()
@@ -151,18 +151,6 @@ Public Class DatabaseTests
         Assert.Equal(1, list.DefaultView.Count)
         Assert.Equal(strPath, list.DefaultView(0)("Path"))
         Assert.NotEqual(0, CInt(list.DefaultView(0)("Encrypted")))
-    End Sub
-
-    ' A tap on a cell of a database row of frm_Choice, as the list raises it.
-    Private Sub ClickRow(ByVal f As Form, ByVal Name As String, ByVal Cell As Integer)
-        Dim ladv As AdvancedList = CType(f, frm_Choice).ladvChoice
-        For i As Integer = 0 To ladv.DataRows.Count - 1
-            If ladv.DataRows(i)(1).ToString = Name Then
-                Raise(ladv, "CellClick", New CellEventArgs(i, Cell, ladv.DataRows(i)))
-                Return
-            End If
-        Next
-        Assert.True(False, Name & " is not listed")
     End Sub
 
 End Class
