@@ -127,6 +127,7 @@ again3:
         clsSettings.FILEOPERATION = True
         If ShowHelp(Nothing, Images, TBARTYPE.CANCELOKHELP, "lblHelpCaption_Assistent", _
             New String() {"Help_SecondStep1", "Help_SecondStep1a", "Help_SecondStep1b"}, True, False) = Windows.Forms.DialogResult.Cancel Then
+            clsSettings.FILEOPERATION = False
             Return False
         End If
 
@@ -152,6 +153,7 @@ again3:
 #If PPC Then
             Windows.Forms.Cursor.Current = Cursors.Default
 #End If
+            clsSettings.FILEOPERATION = False
             Return False
         End Try
         clsSettings.FILEOPERATION = False

@@ -93,6 +93,31 @@ Public Class LockTests
         End Try
     End Sub
 
+    ' J1, J21: Cancel on the assistant's second step (sample categories) at the first log-in leaves
+    ' the idle timeout in force.
+    <Fact>
+    Public Sub IdleTimeoutLocksAfterTheSecondStepIsCancelled()
+        NewSettings()
+        Try
+            NewSafe("C-Lock", "pw4")
+            boolFirstRunStep2 = True
+            Dim frm As frm_Main
+            Using d As New Dialogs(Dialogs.Press(DialogResult.Cancel))
+                frm = NewMain("C-Lock")
+                Assert.Equal({"frm_Help"}, d.Shown)
+            End Using
+            Using d As New Dialogs(Unlock("pw4"))
+                clsIdleTimer.INTERVAL = 1
+                Pump(2500)
+                Assert.Equal({"frm_Lock"}, d.Shown)
+            End Using
+            frm.Close()
+        Finally
+            boolFirstRunStep2 = False
+            clsIdleTimer.INTERVAL = clsSettings.IDLESECS
+        End Try
+    End Sub
+
     ' J21: Cancel in the lock window ends the program's message loop, run as Sub Main runs it
     ' (the main window shown modally over the log in window). A loop that does not end stops
     ' the test run with exit code 1.
