@@ -773,6 +773,7 @@ Partial Public Class frm_Choice
                                             ' plays the disabled sound and the dialog opens again.
                                             Do
                                                 If dlgOpen.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+                                                dlgOpen.FileName = dlgOpen.FileName.Replace("/", "\")
                                                 ' Any file at the chosen path is deleted before the
                                                 ' stored path is changed.
                                                 If IO.File.Exists(dlgOpen.FileName) Then IO.File.Delete(dlgOpen.FileName)

@@ -276,6 +276,7 @@ Public Class frm_File
                         '! File
                         '..File Dialog
                         If Me.dlgFile.ShowDialog = DialogResult.OK Then
+                            Me.dlgFile.FileName = Me.dlgFile.FileName.Replace("/", "\")
                             ' The path is stored as the link text. Closing reads it back when the
                             ' file is copied.
                             Me.dtvFile.Items.Item("dtvlnkAction").Text = Me.dlgFile.FileName

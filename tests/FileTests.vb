@@ -62,18 +62,37 @@ Public Class FileTests
         frm.Close()
     End Sub
 
-    ' A stored file is written back to its path on check-out and read in again, with the changes
-    ' made meanwhile, on check-in.
+    ' A file chosen in the file dialog (a "/" path under Mono) is moved in under its last path part;
+    ' check-out writes it back to its place at once and check-in reads it in again, with the
+    ' changes made meanwhile.
     <Fact>
     Public Sub CheckedOutFileComesBackWithItsChanges()
         NewSettings()
         NewSafe("D-Checkout")
         Dim strPath As String = DataDir & "\d-text.txt"
         File.WriteAllText(strPath, "first")
-        Assert.True(clsSafe.FileAddFile("d-text.txt", "", strPath, True))
-        Assert.False(File.Exists(strPath))
         Dim frm As New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.File, True)
         frm.Show()
+        Dim frmFile As frm_File = Nothing
+        Using d As New Dialogs(
+            Sub(f)
+                frmFile = CType(f, frm_File)
+                Later(f, Sub()
+                             Raise(frmFile.dtvFile, "ItemClick", New ItemEventArgs(frmFile.dtvFile.Items("dtvlnkAction")))
+                             f.DialogResult = DialogResult.OK
+                         End Sub)
+            End Sub,
+            Sub(f)
+                Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(frmFile.dlgFile), ComboBox).Text = strPath.Replace("\", "/")
+                CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(frmFile.dlgFile), Button).PerformClick()
+            End Sub,
+            Dialogs.Press(DialogResult.Yes))
+            Raise(frm.cmdAdd, "Click", EventArgs.Empty)
+            Assert.Equal({"frm_File", "DialogForm", intLT.getMessage("msgQ_DeleteOriginalFile")}, d.Shown)
+        End Using
+        Assert.Equal("d-text.txt", clsSafe.FileList.Rows(0)("Name"))
+        Assert.False(File.Exists(strPath))
         Using d As New Dialogs(Dialogs.Press(DialogResult.No))
             Raise(frm.ladvChoice, "CellClick", New CellEventArgs(0, 5, frm.ladvChoice.DataRows(0)))
             Assert.Equal({String.Format(intLT.getMessage("msgInf_FileCheckedOut"), strPath)}, d.Shown)
