@@ -10,10 +10,8 @@ Public Class CardsTests
     Public Sub CardsAreAddedEditedCopiedAndDeleted()
         NewSettings()
         NewSafe("B-Cards").CategoryAdd("Net", "", "Wifi")
-        Dim strIcon As String = "B-Icon" & Process.GetCurrentProcess.Id
-        Using ico As Stream = GetType(frm_Main).Assembly.GetManifestResourceStream("myCodes.check.ico"), fs As FileStream = File.Create(strAppPath & "\icons\" & strIcon & ".ico")
-            ico.CopyTo(fs)
-        End Using
+        ' one of the icons shipped in icons\ beside the program
+        Dim strIcon As String = "Login"
         Dim frm As New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.Card, False)
         frm.Show()
         Try
@@ -82,7 +80,6 @@ Public Class CardsTests
             Assert.Equal(2, clsSettings.CardsGetList.Rows.Count)
         Finally
             frm.Close()
-            File.Delete(strAppPath & "\icons\" & strIcon & ".ico")
         End Try
     End Sub
 
