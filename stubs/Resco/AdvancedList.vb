@@ -690,11 +690,14 @@ Namespace Resco.Controls
 
         ''' <summary>
         ''' A click on a data row raises CellClick, on the footer FooterClick (RowIndex -2). The
-        ''' handlers may rebuild the rows, so nothing is touched after raising.
+        ''' handlers may rebuild the rows, so nothing is touched after raising. The row is the one
+        ''' under the mouse: Mono hands on a release that came during the menu bar's grab with the
+        ''' coordinates of the form.
         ''' </summary>
         Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
             MyBase.OnMouseClick(e)
             If e.Button <> MouseButtons.Left Then Return
+            e = New MouseEventArgs(e.Button, e.Clicks, PointToClient(MousePosition).X, PointToClient(MousePosition).Y, e.Delta)
             Dim body As Rectangle = Me.Body()
             If e.Y >= body.Bottom AndAlso m_showFooter AndAlso m_footer IsNot Nothing Then
                 Dim h As Integer = ClientSize.Height - body.Bottom
