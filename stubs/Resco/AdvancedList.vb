@@ -697,7 +697,8 @@ Namespace Resco.Controls
         Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
             MyBase.OnMouseClick(e)
             If e.Button <> MouseButtons.Left Then Return
-            e = New MouseEventArgs(e.Button, e.Clicks, PointToClient(MousePosition).X, PointToClient(MousePosition).Y, e.Delta)
+            Dim p As Point = PointToClient(MousePosition)
+            e = New MouseEventArgs(e.Button, e.Clicks, p.X, p.Y, e.Delta)
             Dim body As Rectangle = Me.Body()
             If e.Y >= body.Bottom AndAlso m_showFooter AndAlso m_footer IsNot Nothing Then
                 Dim h As Integer = ClientSize.Height - body.Bottom
