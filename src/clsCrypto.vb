@@ -172,7 +172,7 @@ Public Class clsCrypto
 
     Private Shared Sub Failed(ByVal command As String)
         'Get last error and throw exception
-        Dim lastError As Integer = WinApi.GetLastError()
+        Dim lastError As Integer = Marshal.GetLastWin32Error()
         Dim sb As New StringBuilder(500)
 
         Try

@@ -39,6 +39,7 @@ Public Class cls_DBUpdate
 
             cmdSQL = New SqlCeCommand
             cmdSQL.Connection = cnSQL
+            cmdSQL.Transaction = trSQL
 
             If CurrentVersion.CompareTo(New Version(1, 3, 0, 0)) < 0 Then
                 'SettingsTable Update
@@ -131,6 +132,7 @@ Public Class cls_DBUpdate
 
             cmdSQL = New SqlCeCommand
             cmdSQL.Connection = cnSQL
+            cmdSQL.Transaction = trSQL
 
             If CurrentVersion.CompareTo(New Version(1, 3, 0, 0)) < 0 Then
                 'Create GUIDs and convert ID to GUID, remove ID
@@ -172,9 +174,12 @@ Public Class cls_DBUpdate
                 cmdSQL.CommandText = strDDL
                 cmdSQL.ExecuteNonQuery()
 
+                ' The reader has a command of its own, since cmdSQL runs the updates while it is
+                ' open.
                 strDDL = "SELECT * FROM Category"
-                cmdSQL.CommandText = strDDL
-                rdrSQL = cmdSQL.ExecuteReader()
+                Dim cmdRead As New SqlCeCommand(strDDL, cnSQL)
+                cmdRead.Transaction = trSQL
+                rdrSQL = cmdRead.ExecuteReader()
 
                 While rdrSQL.Read
                     ' Each category hands its new GUID to the items whose old Category equals its
@@ -200,8 +205,8 @@ Public Class cls_DBUpdate
 
                 ' Update Category for each item
                 strDDL = "SELECT * FROM Item"
-                cmdSQL.CommandText = strDDL
-                rdrSQL = cmdSQL.ExecuteReader()
+                cmdRead.CommandText = strDDL
+                rdrSQL = cmdRead.ExecuteReader()
 
                 ' This copies CatTemp into Category for each item, matched by the item's new GUID.
                 While rdrSQL.Read
@@ -211,6 +216,7 @@ Public Class cls_DBUpdate
                 End While
 
                 rdrSQL.Close()
+                cmdRead.Dispose()
 
                 ' Without the default, every new item must be inserted with an explicit Category.
                 strDDL = "ALTER TABLE Item ALTER COLUMN Category DROP DEFAULT"
@@ -292,7 +298,13 @@ Public Class cls_DBUpdate
             End If
 
             'write new Version to table
-            strDDL = "INSERT INTO Settings ( Version ) VALUES ( '" & ThisVersion.ToString & "' )"
+            ' Settings was made empty above; a safe of 1.3 or later has its row already.
+            If CurrentVersion.CompareTo(New Version(1, 3, 0, 0)) < 0 Then
+                strDDL = "INSERT INTO Settings ( Version ) VALUES ( '" & ThisVersion.ToString & "' )"
+            Else
+                strDDL = "UPDATE Settings SET Version = @Version"
+                cmdSQL.Parameters.Add(New SqlCeParameter("@Version", ThisVersion.ToString))
+            End If
             cmdSQL.CommandText = strDDL
             cmdSQL.ExecuteNonQuery()
 

@@ -23,11 +23,11 @@ Public Class cls_ImEx
 
     Public Function Import_myCodes_lite(ByVal File As String, ByVal Password As String) As Boolean
         Dim CryptClass As New cls_Import_myCodes_lite
-        ' The card is created before decryption. Lite_Card_Created is True only when this call
-        ' added it, so the failure path removes only a card this call made.
-        Dim Lite_Card_Created As Boolean = clsSettings.CardsAddCard("myCodes lite", "", New String() {intLT.getMessage("lblName"), intLT.getMessage("lblDescription"), intLT.getMessage("lblValue")}, New Integer() {0, 1, 4})
 
         If CryptClass.DecryptDataSet(File, Password) = True Then
+            ' The card is created once the file is decrypted. Lite_Card_Created is True only when
+            ' this call added it, so the failure path removes only a card this call made.
+            Dim Lite_Card_Created As Boolean = clsSettings.CardsAddCard("myCodes lite", "", New String() {intLT.getMessage("lblName"), intLT.getMessage("lblDescription"), intLT.getMessage("lblValue")}, New Integer() {0, 1, 4})
             Dim dsetData As DataSet = CryptClass.dsetData
 
             Dim MySQLITrans As System.Data.SqlServerCe.SqlCeTransaction = cnSQL.BeginTransaction
@@ -41,9 +41,11 @@ Public Class cls_ImEx
                 cmd1 = New System.Data.SqlServerCe.SqlCeCommand
                 cmd1.CommandType = CommandType.Text
                 cmd1.Connection = cnSQL
+                cmd1.Transaction = MySQLITrans
                 cmd2 = New System.Data.SqlServerCe.SqlCeCommand
                 cmd2.CommandType = CommandType.Text
                 cmd2.Connection = cnSQL
+                cmd2.Transaction = MySQLITrans
 
                 For Each row1 As DataRow In dsetData.Tables("tblCategory").Rows
                     ' The origin is marked by appending a line "(myCodes lite)" to the
@@ -237,9 +239,11 @@ Public Class cls_ImEx
             cmd1 = New System.Data.SqlServerCe.SqlCeCommand
             cmd1.CommandType = CommandType.Text
             cmd1.Connection = cnSQL
+            cmd1.Transaction = MySQLITrans
             cmd2 = New System.Data.SqlServerCe.SqlCeCommand
             cmd2.CommandType = CommandType.Text
             cmd2.Connection = cnSQL
+            cmd2.Transaction = MySQLITrans
 
             For Each row1 As DataRow In dsetData.Tables("Categories").Rows
                 cmd1.CommandText = "SELECT GUID FROM Category WHERE Name = '" & row1("Name").ToString.Replace("'", "''") & "'"
@@ -310,8 +314,9 @@ Public Class cls_ImEx
     ''' </summary>
     Public Function ImportFromCSV(ByVal File As String) As Boolean
 
-        Dim MySQLITrans As System.Data.SqlServerCe.SqlCeTransaction = cnSQL.BeginTransaction
+        ' The file is opened first, so a missing file leaves no transaction open.
         Dim sr As New System.IO.StreamReader(File)
+        Dim MySQLITrans As System.Data.SqlServerCe.SqlCeTransaction = cnSQL.BeginTransaction
         Dim i As Integer
         Dim Container() As String
         Dim InsertSQL As String
@@ -327,9 +332,11 @@ Public Class cls_ImEx
             Cmd1 = New System.Data.SqlServerCe.SqlCeCommand
             Cmd1.CommandType = CommandType.Text
             Cmd1.Connection = cnSQL
+            Cmd1.Transaction = MySQLITrans
             Cmd2 = New System.Data.SqlServerCe.SqlCeCommand
             Cmd2.CommandType = CommandType.Text
             Cmd2.Connection = cnSQL
+            Cmd2.Transaction = MySQLITrans
 
             Do While sr.Peek >= 0
                 strtemp = sr.ReadLine
@@ -342,9 +349,9 @@ Public Class cls_ImEx
                 strtemp = Container(0).Trim(strChar.ToString)
 
                 intMax = Container.GetUpperBound(0)
-                Cmd1.CommandText = "SELECT GUID FROM Category WHERE Name = '" & Container(0).ToString.Replace("'", "''") & "'"
+                Cmd1.CommandText = "SELECT GUID FROM Category WHERE Name = '" & strtemp.Replace("'", "''") & "'"
                 If Cmd1.ExecuteScalar Is Nothing = True Then
-                    Cmd1.CommandText = "INSERT INTO Category (Name, Description, CardDefault) VALUES ('" & Container(0).ToString.Replace("'", "''") & "', " & "'" & "(Imported)" & "', '" & intLT.getMessage("lblStandard") & "')"
+                    Cmd1.CommandText = "INSERT INTO Category (Name, Description, CardDefault) VALUES ('" & strtemp.Replace("'", "''") & "', " & "'" & "(Imported)" & "', '" & intLT.getMessage("lblStandard") & "')"
                     Cmd1.ExecuteNonQuery()
                     ' The new category's GUID is taken as the newest row by TimeStamp, as in the
                     ' lite import. The same ordering rule applies.
@@ -359,11 +366,12 @@ Public Class cls_ImEx
                 ' For example, "Bank;PIN;1234" gives intMax 2. Container(1) and Container(2) fill
                 ' Field00 and Field01, the loop leaves i at 3, and the padding adds 18 empty
                 ' values for Field02 to Field19. Container(1) to Container(20) map to Field00 to
-                ' Field19.
+                ' Field19; a line with more values gives an insert that fails, and nothing is
+                ' imported.
                 For i = 1 To intMax
                     InsertSQL &= ", '" & Container(i).ToString.Replace("'", "''") & "'"
                 Next
-                While i <> 21
+                While i < 21
                     InsertSQL &= ", ''"
                     i = i + 1
                 End While
@@ -460,6 +468,7 @@ Public Class cls_ImEx
                 sb.Append("</Categories>")
                 sb.Append((vbNewLine))
             End While
+            srdr1.Close()
             cmd2.CommandText = "SELECT * FROM Item"
             srdr2 = cmd2.ExecuteReader
             'Daten

@@ -113,6 +113,7 @@ Public Class cls_SafeDB
             Cmd = New SqlCeCommand
             Cmd.CommandType = CommandType.Text
             Cmd.Connection = cnSQL
+            Cmd.Transaction = Trans
             Cmd.CommandText = "SELECT DeskAvailable, LastSync FROM Settings"
             Data = Cmd.ExecuteReader
             Data.Read()
@@ -214,6 +215,8 @@ Public Class cls_SafeDB
 
     Public Function SafeOpen() As Boolean
         Try
+            ' A connection of an earlier open is let go first.
+            If Not cnSQL Is Nothing Then RemoveHandler cnSQL.StateChange, AddressOf ConStateChanged : cnSQL.Dispose()
             cnSQL = New SqlCeConnection("Data Source=" & DBPATH)
             cnSQL.Open()
             ' Attached only after Open succeeds. Every later transition to Closed is routed to
@@ -268,6 +271,7 @@ Public Class cls_SafeDB
         'Open a  Protected DB
 
         Try
+            If Not cnSQL Is Nothing Then cnSQL.Dispose()
             cnSQL = New SqlCeConnection("Data Source=" & DBPATH & _
                         ";password=" & Password & _
                         ";encrypt database=TRUE")
@@ -401,7 +405,7 @@ Public Class cls_SafeDB
                 "' ORDER BY UsedTime, TANID", cnSQL)
         Else
             DataAdapter.SelectCommand = New SqlCeCommand("SELECT TANID, TAN, UsedFor, UsedTime FROM TANItems WHERE ListID = '" & Replace(ListID, "'", "''") & _
-                "' AND UsedTime = '" & System.Data.SqlTypes.SqlDateTime.MinValue.Value.ToString & _
+                "' AND UsedTime = '" & Format(System.Data.SqlTypes.SqlDateTime.MinValue.Value, "s") & _
                 "' ORDER BY UsedTime, TANID", cnSQL)
         End If
         DataAdapter.Fill(DataBlock)
@@ -421,6 +425,7 @@ Public Class cls_SafeDB
         Dim TN As String
         Dim Trans As SqlCeTransaction = cnSQL.BeginTransaction
         Cmd.Connection = cnSQL
+        Cmd.Transaction = Trans
 
         Try
 
@@ -466,6 +471,7 @@ Public Class cls_SafeDB
         Dim Cmd As New SqlCeCommand
         Dim Trans As SqlCeTransaction = cnSQL.BeginTransaction
         Cmd.Connection = cnSQL
+        Cmd.Transaction = Trans
 
         Try
 
@@ -545,6 +551,7 @@ Public Class cls_SafeDB
 
             Trans = cnSQL.BeginTransaction
             Cmd.Connection = cnSQL
+            Cmd.Transaction = Trans
 
             Cmd.CommandText = "DELETE FROM TANList WHERE GUID = '" & Replace(GUID, "'", "''") & "'"
             Cmd.ExecuteNonQuery()
@@ -775,7 +782,7 @@ Public Class cls_SafeDB
                 If DESKAVAIL Then
                     ' A single Deleted row keyed by the Category column stands for every item of
                     ' the category, not one row per item.
-                    cmd.CommandText = "INSERT INTO Deleted (TableName, TableField, KeyValue) VALUES ('Item', 'Category', '''" & _
+                    cmd.CommandText = "INSERT INTO Deleted (TableName, FieldName, KeyValue) VALUES ('Item', 'Category', '''" & _
                         Replace(ID, "'", "''") & "''')"
                     cmd.ExecuteNonQuery()
                 End If
@@ -791,7 +798,7 @@ Public Class cls_SafeDB
             cmd.ExecuteNonQuery()
 
             If DESKAVAIL Then
-                cmd.CommandText = "INSERT INTO Deleted (TableName, TableField, KeyValue) VALUES ('Category', 'GUID', '''" & _
+                cmd.CommandText = "INSERT INTO Deleted (TableName, FieldName, KeyValue) VALUES ('Category', 'GUID', '''" & _
                     Replace(ID, "'", "''") & "''')"
                 cmd.ExecuteNonQuery()
             End If
@@ -1234,14 +1241,10 @@ Public Class cls_SafeDB
                 bytBlob = Data("FileData")
                 Dim strFileName As String = Data("Path").ToString
                 If CInt(Data.Item("CheckOut")) = 1 Then Return True
-                'Write File
-                Dim fs As New FileStream(strFileName, System.IO.FileMode.CreateNew)
-                Dim bw As New BinaryWriter(fs)
-                bw.Write(bytBlob)
-
-                'Close File
-                bw.Close()
-                fs.Close()
+                'Write File; Using closes it, also when the write fails
+                Using fs As New FileStream(strFileName, System.IO.FileMode.CreateNew), bw As New BinaryWriter(fs)
+                    bw.Write(bytBlob)
+                End Using
 
                 'Update DB
                 Cmd.CommandText = "UPDATE FileStore SET Synced = 0, TimeStamp = GETDATE(), CheckOut = 1 WHERE GUID = '" & Replace(ID, "'", "''") & "'"
@@ -1334,7 +1337,7 @@ Public Class cls_SafeDB
             Cmd.ExecuteNonQuery()
 
             If DESKAVAIL Then
-                Cmd.CommandText = "INSERT INTO Deleted (TableName, TableField, KeyValue) VALUES ('FileStore', 'GUID', '''" & _
+                Cmd.CommandText = "INSERT INTO Deleted (TableName, FieldName, KeyValue) VALUES ('FileStore', 'GUID', '''" & _
                     Replace(ID, "'", "''") & "''')"
                 Cmd.ExecuteNonQuery()
             End If
@@ -1361,7 +1364,7 @@ Public Class cls_SafeDB
             Cmd.ExecuteNonQuery()
 
             If DESKAVAIL Then
-                Cmd.CommandText = "INSERT INTO Deleted (TableName, TableField, KeyValue) VALUES ('FileStore', 'GUID', '''" & _
+                Cmd.CommandText = "INSERT INTO Deleted (TableName, FieldName, KeyValue) VALUES ('FileStore', 'GUID', '''" & _
                     Replace(ID, "'", "''") & "''')"
                 Cmd.ExecuteNonQuery()
             End If

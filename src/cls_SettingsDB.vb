@@ -179,7 +179,7 @@ Public Class cls_SettingsDB
         Catch eX As Exception
             Return False
         Finally
-            drSQL.Dispose()
+            If Not drSQL Is Nothing Then drSQL.Dispose()
             drSQL = Nothing
             cmSQL.Dispose()
             cmSQL = Nothing
@@ -249,7 +249,7 @@ Public Class cls_SettingsDB
             Return True
         Catch eX As Exception
             modMain.LogError(eX, Me.ToString & ".SettingsRestore")
-            File.Copy(strConfigPath & ".bak", strConfigPath, True)
+            If File.Exists(strConfigPath & ".bak") Then File.Copy(strConfigPath & ".bak", strConfigPath, True)
             Return False
         Finally
             ReConnect()
@@ -442,7 +442,7 @@ Public Class cls_SettingsDB
             xWriter.Close()
             Return True
         Catch eX As Exception
-            xWriter.Close()
+            If Not xWriter Is Nothing Then xWriter.Close()
             If System.IO.File.Exists(File) Then System.IO.File.Delete(File)
             modMain.LogError(eX, Me.ToString & ".CardExport")
             Return False
@@ -648,7 +648,7 @@ Public Class cls_SettingsDB
             drSQL.Close()
             myTran.Commit()
             Return True
-        Catch SQLError As SqlCeException
+        Catch SQLError As Exception
             If Not drSQL Is Nothing Then drSQL.Close()
             If Not (myTran Is Nothing) Then myTran.Rollback()
             modMain.LogError(SQLError, Me.ToString & ".SafeEdit")
@@ -674,11 +674,12 @@ Public Class cls_SettingsDB
         cmSQL = New SqlCeCommand
         cmSQL.CommandType = CommandType.Text
         cmSQL.Connection = cnSQL
+        cmSQL.Transaction = myTran
         cmSQL.CommandText = "DELETE FROM Safes WHERE GUID = '" & ID.Replace("'", "''") & "'"
         Try
             cmSQL.ExecuteNonQuery()
             If DESKAVAIL Then
-                cmSQL.CommandText = "INSERT INTO Deleted (TableName, TableField, KeyValue) VALUES ('Safes', 'GUID', '''" & _
+                cmSQL.CommandText = "INSERT INTO Deleted (TableName, FieldName, KeyValue) VALUES ('Safes', 'GUID', '''" & _
                                     ID.Replace("'", "''") & "''')"
                 cmSQL.ExecuteNonQuery()
             End If
@@ -749,6 +750,7 @@ Public Class cls_SettingsDB
                 myID = drSQL.Item("GUID").ToString
             End While
             If myName = "" Then
+                drSQL.Close()
                 cmSQL.CommandText = "SELECT * FROM Safes ORDER BY Name ASC"
                 drSQL = cmSQL.ExecuteReader
                 If drSQL.Read Then
@@ -833,6 +835,7 @@ Public Class cls_SettingsDB
             End Select
         Finally
             If Not (myEngine Is Nothing) Then
+                myEngine.Dispose()
                 myEngine = Nothing
             End If
         End Try
@@ -859,6 +862,7 @@ Public Class cls_SettingsDB
             End Select
         Finally
             If Not (myEngine Is Nothing) Then
+                myEngine.Dispose()
                 myEngine = Nothing
             End If
         End Try
@@ -910,8 +914,10 @@ Public Class cls_SettingsDB
             End Select
             Return False
         Finally
-            If Not myEngine Is Nothing Then myEngine = Nothing
+            If Not myEngine Is Nothing Then myEngine.Dispose() : myEngine = Nothing
             If Not cmSQL Is Nothing Then cmSQL = Nothing
+            ' A transaction still open (the early Return) is rolled back.
+            myTran.Dispose()
         End Try
     End Function
     'Cards
@@ -1004,6 +1010,7 @@ Public Class cls_SettingsDB
         Dim cmSQL As New SqlCeCommand
         cmSQL.CommandType = CommandType.Text
         cmSQL.Connection = cnSQL
+        cmSQL.Transaction = myTran
         Try
             Dim myFieldCount As Integer = Names.Length
             Dim sqlCommand As String = "UPDATE Cards SET Synced = 0, Name = '" & NewName.Replace("'", "''") & "', Icon = '" & Icon.Replace("'", "''") & "', FieldCount = " & CStr(myFieldCount)
@@ -1052,7 +1059,7 @@ Public Class cls_SettingsDB
         Try
             cmSQL.ExecuteNonQuery()
             If DESKAVAIL Then
-                cmSQL.CommandText = "INSERT INTO Deleted (TableName, TableField, KeyValue) VALUES ('Cards', 'Name', '''" & _
+                cmSQL.CommandText = "INSERT INTO Deleted (TableName, FieldName, KeyValue) VALUES ('Cards', 'Name', '''" & _
                                     Name.Replace("'", "''") & "''')"
                 cmSQL.ExecuteNonQuery()
             End If

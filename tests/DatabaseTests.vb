@@ -1,4 +1,6 @@
+Imports System.Data.SqlServerCe
 Imports System.IO
+Imports System.Reflection
 Imports Resco.Controls
 Imports myCodes
 
@@ -101,6 +103,57 @@ Public Class DatabaseTests
         Assert.True(safe.SafeOpen("prot-pw"))
         safe.Dispose()
     End Sub
+
+    ' A database whose file is gone (a storage card taken out) can't be renamed: the entry stays.
+    <Fact>
+    Public Sub EntryOfAMissingFileKeepsItsNameWhenTheRenameFails()
+        NewSettings()
+        Assert.True(clsSettings.SafeCreate("A-Gone", DataDir & "\A-Gone." & strExtensionDatabaseUnSafe))
+        File.Delete(DataDir & "\A-Gone." & strExtensionDatabaseUnSafe)
+        Dim strID As String = clsSettings.SafeGetList.Rows(0)("GUID").ToString
+        Assert.False(clsSettings.SafeEdit(strID, "A-Moved", DataDir & "\A-Moved." & strExtensionDatabaseUnSafe))
+        Assert.Equal("A-Gone", clsSettings.SafeGetList.Rows(0)("Name"))
+    End Sub
+
+    ' With desktop sync on (set by the desktop program) each deletion is logged for it: a
+    ' category, a note, a card and a database are deleted, each with its Deleted row.
+    <Fact>
+    Public Sub DeletionsAreLoggedForDesktopSync()
+        NewSettings()
+        NewSafe("A-Sync")
+        SyncOn(clsSafe)
+        Dim strPath As String = clsSafe.DBPATH, strID As String = clsSafe.DBID
+        CloseSafe()
+        clsSafe = New cls_SafeDB(strPath, strID)
+        Assert.True(clsSafe.SafeOpen())
+        Assert.True(clsSafe.DESKAVAIL)
+        clsSafe.CategoryAdd("Web", "", "")
+        Assert.True(clsSafe.CategoryDelete(clsSafe.CategoryList.Rows(0)("GUID").ToString))
+        clsSafe.FileAddNote("Memo", "", cls_SafeDB.FILETYPE.NOTE, New MemoryStream(New Byte() {1}))
+        Assert.True(clsSafe.FileDeleteNote(clsSafe.FileList.Rows(0)("GUID").ToString))
+        Assert.Equal(3, Deleted(clsSafe))
+
+        SyncOn(clsSettings)
+        Assert.True(clsSettings.LoadSettings())
+        Assert.True(clsSettings.CardsAddCard("Sync", "", {"Name"}, {0}))
+        Assert.True(clsSettings.CardsDeleteCard("Sync"))
+        Assert.True(clsSettings.SafeDelete(strID))
+        Assert.Equal(2, Deleted(clsSettings))
+    End Sub
+
+    Private Shared Function Connection(ByVal Owner As Object) As SqlCeConnection
+        Return CType(Owner.GetType.GetField("cnSQL", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Owner), SqlCeConnection)
+    End Function
+
+    Private Shared Sub SyncOn(ByVal Owner As Object)
+        Dim cmd As New SqlCeCommand("UPDATE Settings SET DeskAvailable = 1, LastSync = @Now", Connection(Owner))
+        cmd.Parameters.Add(New SqlCeParameter("@Now", Now))
+        cmd.ExecuteNonQuery()
+    End Sub
+
+    Private Shared Function Deleted(ByVal Owner As Object) As Integer
+        Return CInt(New SqlCeCommand("SELECT COUNT(*) FROM Deleted", Connection(Owner)).ExecuteScalar)
+    End Function
 
     ' J5: Database > Open and the chooser's Open stop at the licence check with its notice; behind
     ' it frm_DBAdd lists the database files of a storage not yet listed and adds the one chosen.

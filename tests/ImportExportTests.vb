@@ -80,6 +80,11 @@ Public Class ImportExportTests
         Dim bank As DataRow = clsSafe.ItemList(cats.Rows(0)("GUID").ToString).Rows(0)
         Assert.Equal({intLT.getMessage("lblStandard"), "PIN", "1234", ""}, {bank("Card"), bank("Field00"), bank("Field01"), bank("Field02")})
         Assert.Equal(3, clsSafe.ItemList(cats.Rows(1)("GUID").ToString).Rows.Count)
+
+        ' A line of more than 20 values can't be written, and then nothing of the file is.
+        File.WriteAllLines(strCsv, {"Shop;a", "Misc" & New String(";"c, 21) & "x"})
+        Assert.False(clsSafe.DataImport(cls_SafeDB.IMPORTTYPE.CSVIMPORT, strCsv))
+        Assert.Equal(2, clsSafe.CategoryList.Rows.Count)
     End Sub
 
     ' The "lite" import can't decrypt without the handheld's CryptoAPI (coredll mapped to "not

@@ -81,12 +81,7 @@ Public Class TANListTests
     Public Sub EditedListKeepsTheUsedMarkAndTheChangedTANsStayUnused()
         NewSettings()
         NewSafe("D-TANEdit")
-        Dim dtb As New DataTable
-        dtb.Columns.Add("TANID", GetType(Integer))
-        dtb.Columns.Add("TAN", GetType(String))
-        dtb.Rows.Add(1, "111111")
-        dtb.Rows.Add(2, "222222")
-        Dim strGUID As String = clsSafe.TANCreateList("Bank", "17", "", False, dtb)
+        Dim strGUID As String = clsSafe.TANCreateList("Bank", "17", "", False, TANTable("111111", "222222"))
         clsSafe.TANUseTAN(strGUID, 2, "Rent")
         Dim frm As New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.TAN, True)
         frm.Show()
@@ -118,6 +113,37 @@ Public Class TANListTests
         Assert.Equal("Rent", clsSafe.TANGetItems(strGUID, True).Select("TANID = 2")(0)("UsedFor"))
         frm.Close()
     End Sub
+
+    ' A list whose TANs can't all be written (a number given twice) is not written at all, and an
+    ' edit that can't be written leaves the list as it was.
+    <Fact>
+    Public Sub ListThatFailsToBeWrittenLeavesNothingChanged()
+        NewSettings()
+        NewSafe("D-TANFail")
+        Dim dtb As DataTable = TANTable("111111", "222222")
+        dtb.Rows(1)("TANID") = 1
+        Assert.Equal("", clsSafe.TANCreateList("Bank", "17", "", False, dtb))
+        Assert.Equal(0, clsSafe.TANListsCount)
+
+        Dim strGUID As String = clsSafe.TANCreateList("Bank", "17", "", False, TANTable("111111"))
+        dtb = clsSafe.TANGetItems(strGUID, True)
+        dtb.Rows.Add(1, "333333")
+        Assert.False(clsSafe.TANEditList(strGUID, "Savings", "17", "", False, dtb))
+        Assert.Equal("Bank", clsSafe.TANGetList(strGUID)("ListName"))
+    End Sub
+
+    ''' <summary>
+    ''' The TANs of a new list as frm_TANList hands them on, numbered from 1.
+    ''' </summary>
+    Private Shared Function TANTable(ByVal ParamArray TAN() As String) As DataTable
+        Dim dtb As New DataTable
+        dtb.Columns.Add("TANID", GetType(Integer))
+        dtb.Columns.Add("TAN", GetType(String))
+        For i As Integer = 0 To TAN.Length - 1
+            dtb.Rows.Add(i + 1, TAN(i))
+        Next
+        Return dtb
+    End Function
 
     Private Shared Function TANs(ByVal dtb As DataTable) As String()
         Dim lst As New List(Of String)
