@@ -214,6 +214,12 @@ Public Class frm_CardImEx
     ''' Cancel. The SIP is hidden only when the close goes ahead, because every refusal path exits
     ''' early.
     ''' </summary>
+    Private Sub frm_CardImEx_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_CardImEx_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If clsSafe IsNot Nothing AndAlso clsSafe.LOCKED Then
             'gesperrt

@@ -295,6 +295,12 @@ Partial Public Class frm_Cards
 
 #Region "region: save card"
 
+    Private Sub frm_Cards_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_Cards_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         If clsSafe.LOCKED = True Then
             SoundHint(SOUNDTYPE.DISABLED)

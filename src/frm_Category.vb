@@ -226,6 +226,12 @@ Partial Public Class frm_Category
 
 #Region "region: save record and restore text"
 
+    Private Sub frm_Category_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_Category_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' While the program is locked, every close is refused, even Cancel.
         If clsSafe.LOCKED = True Then

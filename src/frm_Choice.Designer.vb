@@ -178,6 +178,7 @@ Partial Class frm_Choice
         TextCell1.Alignment = Resco.Controls.Alignment.MiddleCenter
         TextCell1.AutoHeight = False
         TextCell1.Bounds = New System.Drawing.Rectangle(24, 0, 157, 24)
+        TextCell1.CellSource.ColumnIndex = 1
         TextCell1.Name = "txtName"
         TextCell1.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
         TextCell3.Alignment = Resco.Controls.Alignment.MiddleCenter

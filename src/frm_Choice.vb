@@ -421,7 +421,8 @@ Partial Public Class frm_Choice
                     ladvChoice.DataRows.Add(tFRow)
                 Next
 
-                plrWave = New pocketWorks.dev.Audio.Player
+                ' One player for the window, so Stop and Closing reach a sound that is playing.
+                If plrWave Is Nothing Then plrWave = New pocketWorks.dev.Audio.Player
 
             Case CHOICETYPE.Category
                 lblChoiceHeader.Text = intLT.getMessage("lblChoiceHeader_Category")
@@ -781,7 +782,7 @@ Partial Public Class frm_Choice
                                                     If clsSafe.FileCheckOut(e.DataRow(0).ToString) = True Then
 
                                                         If MessageBox.Show(String.Format(intLT.getMessage("msgInf_FileCheckedOut"), dlgOpen.FileName), intLT.getMessage("msgCapt_Notice"), MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
-                                                            OpenNETCF.Diagnostics.Process.Start(e.DataRow(2).ToString.Split(vbNewLine)(0), "")
+                                                            OpenNETCF.Diagnostics.Process.Start(dlgOpen.FileName, "")
                                                         End If
                                                         LoadData()
                                                     End If
@@ -956,6 +957,12 @@ Partial Public Class frm_Choice
         End Select
 
         Cursor.Current = Cursors.Default
+    End Sub
+
+    Private Sub frm_Choice_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
     End Sub
 
     Private Sub frm_Choice_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing

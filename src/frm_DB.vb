@@ -370,8 +370,8 @@ Partial Public Class frm_DB
 
                     Cursor.Current = Cursors.WaitCursor
 
-                    ' In edit mode the checkbox is hidden and ItemChanged never runs for it, so
-                    ' its designer default (checked) decides which extension is probed here.
+                    ' In edit mode the checkbox is hidden; frm_Choice sets it from the record
+                    ' before showing the dialog, so it gives the record's extension here.
                     If (CType(dtvDB.Items("dtvchkSafe"), Resco.Controls.ItemCheckBox).CheckState = CheckState.Checked) Then
 
                         strDBFile = dtvDB.Items("dtvcbxStorage").Text & strFolderData & "\" & dtvDB.Items("dtvtxtName").Text & "." & strExtensionDatabaseSafe

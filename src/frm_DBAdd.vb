@@ -66,14 +66,13 @@ Partial Public Class frm_DBAdd
 
                 Dim strFilename As String
 
-                ' InStr returns a position, and any non-zero value counts as True. The safe
-                ' extension is tested first, so a name that contains both extensions is treated as
-                ' safe.
-                If InStr(dtvDBAdd.Items.Item("dtvcbxFile").Text, strExtensionDatabaseSafe) Then
+                ' The name's own extension decides, so a name that holds the other extension text
+                ' (e.g. "myCsNotes.myCu") keeps its type.
+                If dtvDBAdd.Items.Item("dtvcbxFile").Text.EndsWith("." & strExtensionDatabaseSafe) Then
                     'The database to add is a safed one
                     strFilename = dtvDBAdd.Items.Item("dtvcbxFile").Text.Replace("." & strExtensionDatabaseSafe, "")
                     blnSafeStatus = True
-                ElseIf InStr(dtvDBAdd.Items.Item("dtvcbxFile").Text, strExtensionDatabaseUnSafe) Then
+                ElseIf dtvDBAdd.Items.Item("dtvcbxFile").Text.EndsWith("." & strExtensionDatabaseUnSafe) Then
                     'The database to add is a unsafed one
                     strFilename = dtvDBAdd.Items.Item("dtvcbxFile").Text.Replace("." & strExtensionDatabaseUnSafe, "")
                     blnSafeStatus = False

@@ -105,6 +105,11 @@ Public Class frm_Details
     ''' This runs when modMain.Locked fires. It hides the list, then closes the form by setting
     ''' DialogResult.
     ''' </summary>
+    Private Sub frm_Details_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler modMain.Locked, AddressOf LockScreen
+    End Sub
+
     Private Sub LockScreen()
         Try
             Me.WindowState = FormWindowState.Normal

@@ -398,6 +398,12 @@ Public Class frm_File
     ''' All saving happens here. Cancelling the close keeps the form open so the user can correct
     ''' the entry or retry the save.
     ''' </summary>
+    Private Sub frm_File_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_File_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         If plrWave.Playing Then plrWave.Stop()
 

@@ -188,6 +188,11 @@ Partial Public Class frm_Help
         End Select
     End Sub
 
+    Private Sub frm_Help_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+    End Sub
+
     Private Sub frm_Help_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         SoundHint(SOUNDTYPE.MENUCLOSE)
     End Sub

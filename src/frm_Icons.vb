@@ -196,6 +196,12 @@ Public Class frm_Icons
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
+    Private Sub frm_Icons_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler modMain.Locked, AddressOf LockScreen
+        RemoveHandler modMain.UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_Icons_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         ' While locked, the close is cancelled before the selection is read, so strIconName

@@ -207,6 +207,12 @@ Public Class frm_ImEx
     ''' The import or export itself runs here. Any failure sets e.Cancel so the form stays open for
     ''' correction. Only a Cancel result skips the work.
     ''' </summary>
+    Private Sub frm_ImEx_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf Me.LockScreen
+        RemoveHandler UnLocked, AddressOf Me.UnlockScreen
+    End Sub
+
     Private Sub frm_ImEx_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' While locked, the form cannot close by any route.
         If clsSafe.LOCKED Then

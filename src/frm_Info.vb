@@ -119,6 +119,12 @@ Partial Public Class frm_Info
 
 #End Region
 
+    Private Sub frm_Info_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf Me.LockScreen
+        RemoveHandler UnLocked, AddressOf Me.UnlockScreen
+    End Sub
+
     Private Sub frm_Info_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         'Verlasse Formular

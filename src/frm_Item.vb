@@ -479,6 +479,12 @@ Partial Public Class frm_Item
     End Sub
 
     '-------- Lock #2 - Codes
+    Private Sub frm_Item_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_Item_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         'Cancel if user wants to return to previous form
@@ -571,10 +577,11 @@ Partial Public Class frm_Item
     Private Sub mitPaste_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mitPaste.Click
 
         Dim txt As ItemTextBox = dtvItem.SelectedItem
+        ' The text goes in at the caret, in place of the selection.
         If txt.SelectionLength > 0 Then
-            dtvItem.SelectedItem.Text = dtvItem.SelectedItem.Text.Insert(txt.SelectionStart, OpenNETCF.Windows.Forms.Clipboard.GetClipboardText)
+            dtvItem.SelectedItem.Text = dtvItem.SelectedItem.Text.Remove(txt.SelectionStart, txt.SelectionLength).Insert(txt.SelectionStart, OpenNETCF.Windows.Forms.Clipboard.GetClipboardText)
         Else
-            dtvItem.SelectedItem.Text += OpenNETCF.Windows.Forms.Clipboard.GetClipboardText
+            dtvItem.SelectedItem.Text = dtvItem.SelectedItem.Text.Insert(txt.SelectionStart, OpenNETCF.Windows.Forms.Clipboard.GetClipboardText)
         End If
 
 
@@ -592,8 +599,8 @@ Partial Public Class frm_Item
     Private Sub mnuCtx_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCtx.Popup
 
         ' Copy, cut, paste and select all cast the selected item to ItemTextBox; with nothing
-        ' selected every entry is disabled.
-        If dtvItem.SelectedItem Is Nothing Then
+        ' selected, or a link (category, card) selected, every entry is disabled.
+        If dtvItem.SelectedItem Is Nothing OrElse Not TypeOf dtvItem.SelectedItem Is ItemTextBox Then
             mitCopy.Enabled = False
             mitCut.Enabled = False
             mitPaste.Enabled = False
@@ -608,6 +615,7 @@ Partial Public Class frm_Item
         If CType(dtvItem.SelectedItem, ItemTextBox).SelectedText <> Nothing Then
             mitCopy.Enabled = True
             mitCut.Enabled = True
+            mitSelectAll.Enabled = True
         Else
             mitCopy.Enabled = False
             mitCut.Enabled = False

@@ -60,6 +60,7 @@ Public Class frm_LogIn
                 'Show LogIn Panel
                 pnlLogIn.Visible = True
             Else
+                Cursor.Current = Cursors.Default
                 Exit Sub
             End If
         End If
@@ -233,9 +234,6 @@ Public Class frm_LogIn
         End Select
         'BringToFront and Focus
         advL_MenuSys.BringToFront()
-        ' The list must have focus so that its LostFocus handler hides it when the user taps
-        ' elsewhere.
-        advL_MenuSys.Focus()
         'If .Visible, toggle visibility
         If advL_MenuSys.Text = MenuID.ToString Then
             advL_MenuSys.Visible = False
@@ -244,6 +242,9 @@ Public Class frm_LogIn
             advL_MenuSys.Visible = True
             advL_MenuSys.Text = MenuID
         End If
+        ' The list must have focus so that its LostFocus handler hides it when the user taps
+        ' elsewhere; a hidden list can't take it, so this follows the toggle.
+        advL_MenuSys.Focus()
         'Sound
         If advL_MenuSys.Visible Then SoundHint(SOUNDTYPE.MENUOPEN)
     End Sub

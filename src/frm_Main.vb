@@ -383,9 +383,7 @@ Inherits System.Windows.Forms.Form
 
       End Select
 
-      ' Focus is needed so that LostFocus can close the menu when the user taps elsewhere.
       advL_MenuSys.BringToFront()
-      advL_MenuSys.Focus()
 
       ' Text records which menu is open, and "" means none is. Clicking the same menu item again
       ' finds its own ID here and closes the list, while a different ID reopens the list with the
@@ -397,6 +395,10 @@ Inherits System.Windows.Forms.Form
          advL_MenuSys.Visible = True
          advL_MenuSys.Text = MenuID
       End If
+
+      ' Focus is needed so that LostFocus can close the menu when the user taps elsewhere; a
+      ' hidden list can't take it, so this follows the toggle.
+      advL_MenuSys.Focus()
 
       If advL_MenuSys.Visible = True Then SoundHint(SOUNDTYPE.MENUOPEN)
 
@@ -665,6 +667,12 @@ Inherits System.Windows.Forms.Form
    ''' A locked safe cancels every close attempt. Otherwise the close is cancelled only when
    ''' SafeClose returns False.
    ''' </summary>
+   Private Sub frm_Main_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+      ' The lock events are Shared: a window that is gone lets go of them.
+      RemoveHandler modMain.Locked, AddressOf LockScreen
+      RemoveHandler modMain.UnLocked, AddressOf UnlockScreen
+   End Sub
+
    Private Sub frm_Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
       If clsSafe.LOCKED = True Then
          SoundHint(SOUNDTYPE.DISABLED)

@@ -227,6 +227,12 @@ Partial Public Class frm_Maintenance
 
 #Region "region: run the action"
 
+    Private Sub frm_Maintenance_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_Maintenance_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         If clsSafe IsNot Nothing AndAlso clsSafe.LOCKED Then

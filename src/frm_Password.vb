@@ -197,6 +197,12 @@ Public Class frm_Password
     ''' Every rejected input sets e.Cancel, which keeps the dialog open with focus on the field to
     ''' correct. Only Cancel or a successful save lets it close.
     ''' </summary>
+    Private Sub frm_Password_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler modMain.Locked, AddressOf LockScreen
+        RemoveHandler modMain.UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_Password_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         Dim blnTryAgain As Boolean

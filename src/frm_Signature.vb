@@ -222,6 +222,12 @@ Partial Public Class frm_Signature
 
 #Region "region: save drawing"
 
+    Private Sub frm_Signature_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_Signature_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         If clsSafe.LOCKED = True Then
             SoundHint(SOUNDTYPE.DISABLED)

@@ -510,7 +510,10 @@ Partial Public Class frm_TANItems
                         'use the tan
                         OpenNETCF.Windows.Forms.Clipboard.SetClipboardText(CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TAN").ToString)
                         SoundHint(SOUNDTYPE.MENUOPEN)
-                        clsSafe.TANUseTAN(strListID, CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TANID"), "")
+                        If clsSafe.TANUseTAN(strListID, CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TANID"), "") = False Then
+                            MessageBox.Show(intLT.getMessage("msgErr_TryAgain"), intLT.getMessage("msgCapt_Error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                            Exit Sub
+                        End If
 
                         dtvTANItems.Items.Item("dtvtxtTAN2").Text = ""
                         dtvTANItems.Items.Item("dtvtxtTANUse").Text = ""
@@ -553,6 +556,12 @@ Partial Public Class frm_TANItems
                 LoadData()
             End If
         End If
+    End Sub
+
+    Private Sub frm_TANItems_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
     End Sub
 
     Private Sub frm_TANItems_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing

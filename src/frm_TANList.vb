@@ -214,6 +214,12 @@ Partial Public Class frm_TANList
 
 #Region "region: save list"
 
+    Private Sub frm_TANList_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' The lock events are Shared: a window that is gone lets go of them.
+        RemoveHandler Locked, AddressOf LockScreen
+        RemoveHandler UnLocked, AddressOf UnlockScreen
+    End Sub
+
     Private Sub frm_TANList_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         If clsSafe.LOCKED = True Then
             SoundHint(SOUNDTYPE.DISABLED)

@@ -67,7 +67,7 @@ Public Class int_pW_Helper
 
     Public Function Execute(ByVal Executable As String, Optional ByVal Parameters As String = "") As Boolean
         Try
-            CreateProcess(Executable, Parameters, IntPtr.Zero, IntPtr.Zero, False, 0, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
+            If CreateProcess(Executable, Parameters, IntPtr.Zero, IntPtr.Zero, False, 0, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero) = 0 Then Return False
             Return True
         Catch ex As Exception
             Return False
@@ -151,7 +151,9 @@ Public Class int_pW_Helper
         Dim strIconList() As String
         For Each strItem In FindFilesInFolder(strAppPath & "\icons", "ico")
             Try
-                Images.Images.Add(New Icon(New StreamReader(strAppPath & "\icons\" & strItem).BaseStream, 16, 16))
+                Using srIcon As New StreamReader(strAppPath & "\icons\" & strItem)
+                    Images.Images.Add(New Icon(srIcon.BaseStream, 16, 16))
+                End Using
                 IconList.Add(strItem.Replace(".ico", ""))
                 Icons.Add(strItem.Replace(".ico", ""), IconCounter)
                 IconCounter += 1

@@ -386,7 +386,11 @@ Module modMain
                 clsFirstrun.Dispose()
                 Return True
             Else
+                clsFirstrun.Dispose()
                 Application.Exit()
+                ' Application.Exit does nothing before the message loop runs: Main ends through
+                ' its error path, which logs this and tells the user.
+                Throw New IOException("The settings database could not be made: " & strConfigPath)
                 Return False
 
             End If
@@ -623,6 +627,10 @@ Module modMain
         ' Key-coloured pixels are skipped while drawing, so the background fill painted above
         ' shows through in their place.
         g.DrawImage(bmp, r, 0, 0, bmp.Width, bmp.Height, GraphicsUnit.Pixel, ia)
+
+        ia.Dispose()
+        bgBrush.Dispose()
+        g.Dispose()
 
         Return retBmp
 

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports Resco.Controls
 Imports myCodes
 
@@ -14,6 +15,7 @@ Public Class CardsTests
         Dim strIcon As String = "Login"
         Dim frm As New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.Card, False)
         frm.Show()
+        Dim intListeners As Integer = LockListeners()
         Try
             ' add: two fields, the second a password, and the icon from the icon chooser
             Using d As New Dialogs(
@@ -39,6 +41,8 @@ Public Class CardsTests
                 Raise(frm.cmdAdd, "Click", EventArgs.Empty)
                 Assert.Equal({"frm_Cards", "frm_Icons"}, d.Shown)
             End Using
+            ' the two windows, closed, no longer listen to the program's lock events
+            Assert.Equal(intListeners, LockListeners())
             Dim card As DataRow = clsSettings.CardsGetCard("Wifi")
             Assert.Equal(strIcon, card("Icon"))
             Assert.Equal(2, CInt(card("FieldCount")))
@@ -111,6 +115,15 @@ Public Class CardsTests
             l.Add(CStr(frm.ladvChoice.DataRows(i)(1)))
         Next
         Return l
+    End Function
+
+    Private Shared Function LockListeners() As Integer
+        Dim intCount As Integer = 0
+        For Each strEvent As String In {"LockedEvent", "UnLockedEvent"}
+            Dim d As [Delegate] = CType(GetType(modMain).GetField(strEvent, BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), [Delegate])
+            If d IsNot Nothing Then intCount += d.GetInvocationList.Length
+        Next
+        Return intCount
     End Function
 
 End Class

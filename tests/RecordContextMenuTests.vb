@@ -55,6 +55,28 @@ Public Class RecordContextMenuTests
         frm.Close()
     End Sub
 
+    ' Paste takes the place of the selection, or goes in at the caret; with a link (category,
+    ' card) selected the menu offers nothing.
+    <Fact>
+    Public Sub PasteGoesInAtTheCaretAndALinkOffersNothing()
+        Dim frm As frm_Item = NewItem()
+        OpenNETCF.Windows.Forms.Clipboard.SetClipboardText("bob")
+        Dim txtUser As ItemTextBox = Box(frm, "dtvtxtField01")
+        txtUser.SelectionStart = 1
+        txtUser.SelectionLength = 3
+        Raise(frm.mitPaste, "Click", EventArgs.Empty)
+        Assert.Equal("abobe", txtUser.Text)
+        txtUser.SelectionStart = 1
+        txtUser.SelectionLength = 0
+        Raise(frm.mitPaste, "Click", EventArgs.Empty)
+        Assert.Equal("abobbobe", txtUser.Text)
+
+        frm.dtvItem.SelectedItem = frm.dtvItem.Items("dtvlnkCard")
+        Assert.Equal({False, False, False, False}, Enabled(frm))
+        frm.DialogResult = DialogResult.Cancel
+        frm.Close()
+    End Sub
+
     ' J22: Ctrl+A, Ctrl+C, Ctrl+X and Ctrl+V in a field do the same.
     <Fact>
     Public Sub CtrlKeysCopyCutAndPaste()
