@@ -12,11 +12,7 @@ Public Class ImportExportTests
         NewSafe("D-Export")
         clsSafe.CategoryAdd("Web", "Sites", "Login")
         clsSafe.ItemAdd(clsSafe.CategoryList.Rows(0)("GUID").ToString, "Login", {"Shop & Co", "me", "secret", "", ""})
-        Dim dtb As New DataTable
-        dtb.Columns.Add("TANID", GetType(Integer))
-        dtb.Columns.Add("TAN", GetType(String))
-        dtb.Rows.Add(1, "111111")
-        clsSafe.TANUseTAN(clsSafe.TANCreateList("Bank", "17", "", False, dtb), 1, "Rent")
+        clsSafe.TANUseTAN(clsSafe.TANCreateList("Bank", "17", "", False, TANTable("111111")), 1, "Rent")
         For intType As Integer = 0 To 2
             Using d As New Dialogs(
                 Sub(f)

@@ -132,19 +132,6 @@ Public Class TANListTests
         Assert.Equal("Bank", clsSafe.TANGetList(strGUID)("ListName"))
     End Sub
 
-    ''' <summary>
-    ''' The TANs of a new list as frm_TANList hands them on, numbered from 1.
-    ''' </summary>
-    Private Shared Function TANTable(ByVal ParamArray TAN() As String) As DataTable
-        Dim dtb As New DataTable
-        dtb.Columns.Add("TANID", GetType(Integer))
-        dtb.Columns.Add("TAN", GetType(String))
-        For i As Integer = 0 To TAN.Length - 1
-            dtb.Rows.Add(i + 1, TAN(i))
-        Next
-        Return dtb
-    End Function
-
     Private Shared Function TANs(ByVal dtb As DataTable) As String()
         Dim lst As New List(Of String)
         For Each rowX As DataRow In dtb.Select("", "TANID")

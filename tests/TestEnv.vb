@@ -75,6 +75,19 @@ Public Module TestEnv
         Source.GetType.GetMethod("On" & EventName, flags, Nothing, New Type() {e.GetType}, Nothing).Invoke(Source, New Object() {e})
     End Sub
 
+    ''' <summary>
+    ''' The TANs of a new list as frm_TANList hands them on, numbered from 1.
+    ''' </summary>
+    Public Function TANTable(ByVal ParamArray TAN() As String) As DataTable
+        Dim dtb As New DataTable
+        dtb.Columns.Add("TANID", GetType(Integer))
+        dtb.Columns.Add("TAN", GetType(String))
+        For i As Integer = 0 To TAN.Length - 1
+            dtb.Rows.Add(i + 1, TAN(i))
+        Next
+        Return dtb
+    End Function
+
     Public Sub CloseSafe()
         If clsSafe IsNot Nothing Then clsSafe.Dispose()
         clsSafe = Nothing
