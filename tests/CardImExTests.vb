@@ -4,7 +4,7 @@ Imports myCodes
 
 Public Class CardImExTests
 
-    ' J8: card export writes the own cards to a .myCc file (refused while there is none but the
+    ' Card export writes the own cards to a .myCc file (refused while there is none but the
     ' standard card); fresh settings import them, and a second import skips the cards it has.
     <Fact>
     Public Sub ExportedCardsImportIntoFreshSettings()

@@ -5,7 +5,7 @@ Imports myCodes
 
 Public Class CardsTests
 
-    ' J17: Program > Cards lists the cards; a card is added with its fields, types and icon, edited,
+    ' Program > Cards lists the cards; a card is added with its fields, types and icon, edited,
     ' copied and deleted there. The standard card offers neither edit nor delete.
     <Fact>
     Public Sub CardsAreAddedEditedCopiedAndDeleted()

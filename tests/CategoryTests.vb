@@ -42,7 +42,7 @@ End Module
 
 Public Class CategoryTests
 
-    ' J13: the Category button opens the chooser; a category added there (name, description,
+    ' The Category button opens the chooser; a category added there (name, description,
     ' default card from the card chooser) is chosen and takes a record of its card.
     <Fact>
     Public Sub AddedCategoryIsChosenAndKeepsARecord()
@@ -93,7 +93,7 @@ Public Class CategoryTests
         frm.Close()
     End Sub
 
-    ' J13: an empty name is refused; without a card OK stores the standard card, Cancel keeps
+    ' An empty name is refused; without a card OK stores the standard card, Cancel keeps
     ' the window open.
     <Fact>
     Public Sub NameIsNeededAndNoCardMeansTheStandardCard()
@@ -117,7 +117,7 @@ Public Class CategoryTests
         Assert.Equal({"Pets", "", intLT.getMessage("lblStandard")}, {CStr(cat("Name")), CStr(cat("Description")), CStr(cat("CardDefault"))})
     End Sub
 
-    ' J13: a new default card is given to the category's records on Yes, not on No.
+    ' A new default card is given to the category's records on Yes, not on No.
     <Fact>
     Public Sub EditedDefaultCardGoesToTheRecordsOnYesOnly()
         NewSettings()
@@ -147,7 +147,7 @@ Public Class CategoryTests
         ch.Close()
     End Sub
 
-    ' J13: the chooser deletes a category with its records after OK (Cancel keeps it); the code
+    ' The chooser deletes a category with its records after OK (Cancel keeps it); the code
     ' can also move the records to another category.
     <Fact>
     Public Sub DeletedCategoryTakesItsRecordsOrHandsThemOn()

@@ -6,7 +6,7 @@ Imports myCodes
 
 Public Class ColorTests
 
-    ' J10: Extras > Colours on the login window; a colour chosen there is saved to colors.cfg,
+    ' Extras > Colours on the login window; a colour chosen there is saved to colors.cfg,
     ' read back by GetColors and applied to the window.
     <Fact>
     Public Sub ChosenColourIsSavedAndApplied()

@@ -6,7 +6,7 @@ Imports myCodes
 
 Public Class DatabaseTests
 
-    ' J3: the Select button and Database > Select list the databases; a tap on a name makes it the
+    ' The Select button and Database > Select list the databases; a tap on a name makes it the
     ' active one; the entry can be renamed (frm_DB) or removed with its file.
     <Fact>
     Public Sub SelectRenameAndDeleteDatabases()
@@ -59,7 +59,7 @@ Public Class DatabaseTests
         End Try
     End Sub
 
-    ' J4: the New button makes a protected database in the storage chosen and Database > New an
+    ' The New button makes a protected database in the storage chosen and Database > New an
     ' unprotected one; with two databases listed, both and the chooser's Add refuse with the notice.
     <Fact>
     Public Sub NewDatabasesUpToTheUnregisteredLimit()
@@ -155,7 +155,7 @@ Public Class DatabaseTests
         Return CInt(New SqlCeCommand("SELECT COUNT(*) FROM Deleted", Connection(Owner)).ExecuteScalar)
     End Function
 
-    ' J5: Database > Open and the chooser's Open stop at the licence check with its notice; behind
+    ' Database > Open and the chooser's Open stop at the licence check with its notice; behind
     ' it frm_DBAdd lists the database files of a storage not yet listed and adds the one chosen.
     <Fact>
     Public Sub OpenDatabaseStopsAtTheLicenceCheck()

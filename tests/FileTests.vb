@@ -4,7 +4,7 @@ Imports myCodes
 
 Public Class FileTests
 
-    ' J15: the file list (frm_Main's file button) adds a drawn note through frm_File and
+    ' The file list (frm_Main's file button) adds a drawn note through frm_File and
     ' frm_Signature, shows it, refuses a second entry unregistered and deletes the note.
     <Fact>
     Public Sub DrawnNoteIsAddedShownLimitedAndDeleted()

@@ -4,7 +4,7 @@ Imports myCodes
 
 Public Class FirstStartTests
 
-    ' J1: on the first start the assistant takes the settings, imports the sample cards and makes the
+    ' On the first start the assistant takes the settings, imports the sample cards and makes the
     ' first database; the first log-in to it adds the sample categories.
     <Fact>
     Public Sub AssistantMakesTheFirstDatabaseWithTheSamples()
@@ -65,7 +65,7 @@ Public Class FirstStartTests
         Assert.Equal(samples, categories)
     End Sub
 
-    ' J1: leaving the assistant removes the settings made so far and ends the program without an
+    ' Leaving the assistant removes the settings made so far and ends the program without an
     ' error; the next start begins anew.
     <Fact>
     Public Sub LeavingTheAssistantEndsTheProgramCleanly()

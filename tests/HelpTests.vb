@@ -3,7 +3,7 @@ Imports myCodes
 
 Public Class HelpTests
 
-    ' J9: the help button of the login window, of the main window and of the card import window
+    ' The help button of the login window, of the main window and of the card import window
     ' show their texts; Extras > First steps shows the overview after the first text.
     <Fact>
     Public Sub HelpButtonsAndFirstStepsShowTheirTexts()

@@ -4,7 +4,7 @@ Imports myCodes
 
 Public Class ImportExportTests
 
-    ' J19: Program > Import/Export writes the database as XML, text and TAN text into the chosen
+    ' Program > Import/Export writes the database as XML, text and TAN text into the chosen
     ' folder; an import stops at the licence check with its notice and leaves the window open.
     <Fact>
     Public Sub ExportWindowWritesEachFormatAndImportStopsAtTheLicence()

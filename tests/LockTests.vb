@@ -31,7 +31,7 @@ Public Class LockTests
         Raise(frm.tbarMain, "ButtonClick", New ToolBarButtonClickEventArgs(frm.tbarMain.Buttons(2)))
     End Sub
 
-    ' J21: the toolbar lock hides the window behind the lock window; an empty and a wrong
+    ' The toolbar lock hides the window behind the lock window; an empty and a wrong
     ' password are refused, the right one opens the database and the window again.
     <Fact>
     Public Sub ToolbarLockOpensAgainWithTheRightPassword()
@@ -58,7 +58,7 @@ Public Class LockTests
         clsIdleTimer.INTERVAL = clsSettings.IDLESECS
     End Sub
 
-    ' J21: the idle timeout and the return from standby lock a protected database once each,
+    ' The idle timeout and the return from standby lock a protected database once each,
     ' also when the main window was opened before; an unprotected one is never locked.
     <Fact>
     Public Sub IdleTimeoutAndStandByLockAProtectedDatabaseOnce()
@@ -93,7 +93,7 @@ Public Class LockTests
         End Try
     End Sub
 
-    ' J1, J21: Cancel on the assistant's second step (sample categories) at the first log-in leaves
+    ' Cancel on the assistant's second step (sample categories) at the first log-in leaves
     ' the idle timeout in force.
     <Fact>
     Public Sub IdleTimeoutLocksAfterTheSecondStepIsCancelled()
@@ -118,7 +118,7 @@ Public Class LockTests
         End Try
     End Sub
 
-    ' J21: Cancel in the lock window ends the program's message loop, run as Sub Main runs it
+    ' Cancel in the lock window ends the program's message loop, run as Sub Main runs it
     ' (the main window shown modally over the log in window). A loop that does not end stops
     ' the test run with exit code 1.
     <Fact>

@@ -4,7 +4,7 @@ Imports myCodes
 
 Public Class LogInTests
 
-    ' J2: an unprotected database opens at once; a protected one asks its password.
+    ' An unprotected database opens at once; a protected one asks its password.
     <Fact>
     Public Sub ProtectedDatabaseOpensOnlyWithItsPassword()
         NewSettings()
@@ -32,7 +32,7 @@ Public Class LogInTests
         Assert.Null(clsSafe)
     End Sub
 
-    ' J2: the password a protected database is made with opens it through cls_SafeDB; no other does.
+    ' The password a protected database is made with opens it through cls_SafeDB; no other does.
     <Fact>
     Public Sub ProtectedDatabaseKeepsItsPassword()
         NewSettings()
@@ -49,7 +49,7 @@ Public Class LogInTests
         safe.Dispose()
     End Sub
 
-    ' J2: in safe mode the third wrong password in a row locks the program for 10 minutes and ends
+    ' In safe mode the third wrong password in a row locks the program for 10 minutes and ends
     ' it; the next start refuses while the lock lasts.
     <Fact>
     Public Sub ThirdWrongPasswordLocksTheProgram()

@@ -5,7 +5,7 @@ Imports myCodes
 
 Public Class MaintenanceTests
 
-    ' J7: Program > Maintenance backs up the settings with the card icons into the program folder;
+    ' Program > Maintenance backs up the settings with the card icons into the program folder;
     ' the restore brings back the settings of that time and, from the icon zip, the icons.
     <Fact>
     Public Sub BackupRestoresSettingsAndIcons()

@@ -3,7 +3,7 @@ Imports myCodes
 
 Public Class MasterPasswordTests
 
-    ' J18: Program > Password changes a database's password: a wrong old password is refused (the
+    ' Program > Password changes a database's password: a wrong old password is refused (the
     ' window stays, the user is to be logged out); the right one compacts the database with the new
     ' password, which keeps the data, and only the new password opens it.
     <Fact>

@@ -23,7 +23,7 @@ Public Class PasswordGeneratorTests
         Assert.Equal("", helper.PWGen(0, int_pW_Helper.PWGENTYPE.NUMERIC))
     End Sub
 
-    ' J20: a record field's context menu opens the generator; the password made there fills the field.
+    ' A record field's context menu opens the generator; the password made there fills the field.
     <Fact>
     Public Sub GeneratedPasswordFillsTheRecordField()
         NewSettings()

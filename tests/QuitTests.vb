@@ -4,7 +4,7 @@ Imports OpenNETCF.Windows.Forms
 
 Public Class QuitTests
 
-    ' J12: the main window's Exit button and Program > Lock & exit close it and clear the
+    ' The main window's Exit button and Program > Lock & exit close it and clear the
     ' clipboard; Program > Quit of the login window ends the program, which clears it at the end.
     <Fact>
     Public Sub LeavingClearsTheClipboard()

@@ -23,7 +23,7 @@ Public Class RecordContextMenuTests
         Return {frm.mitCopy.Enabled, frm.mitCut.Enabled, frm.mitPaste.Enabled, frm.mitSelectAll.Enabled}
     End Function
 
-    ' J22: select all, copy and cut a field through the context menu and paste it into another;
+    ' Select all, copy and cut a field through the context menu and paste it into another;
     ' the menu offers only what applies.
     <Fact>
     Public Sub ContextMenuCopiesCutsAndPastesAField()
@@ -77,7 +77,7 @@ Public Class RecordContextMenuTests
         frm.Close()
     End Sub
 
-    ' J22: Ctrl+A, Ctrl+C, Ctrl+X and Ctrl+V in a field do the same.
+    ' Ctrl+A, Ctrl+C, Ctrl+X and Ctrl+V in a field do the same.
     <Fact>
     Public Sub CtrlKeysCopyCutAndPaste()
         Dim frm As frm_Item = NewItem()

@@ -20,7 +20,7 @@ Public Class RecordTests
         Return strID
     End Function
 
-    ' J14: a record opens in the list with its value and password rows, the password shows on a
+    ' A record opens in the list with its value and password rows, the password shows on a
     ' click, a value is copied, the record closes; the details view copies the password.
     <Fact>
     Public Sub OpenedRecordShowsItsValuesAndCopiesThem()
@@ -53,7 +53,7 @@ Public Class RecordTests
         frm.Close()
     End Sub
 
-    ' J14: a new record needs its title; an edited record opened in the list opens again where
+    ' A new record needs its title; an edited record opened in the list opens again where
     ' it now sorts; a record is deleted after OK only.
     <Fact>
     Public Sub RecordIsAddedEditedAndDeleted()
@@ -95,7 +95,7 @@ Public Class RecordTests
         frm.Close()
     End Sub
 
-    ' J14: without a category the chooser opens; unregistered, a fourth record is refused from
+    ' Without a category the chooser opens; unregistered, a fourth record is refused from
     ' the button and from the New menu.
     <Fact>
     Public Sub RecordNeedsACategoryAndStopsAtThreeRecords()
@@ -120,7 +120,7 @@ Public Class RecordTests
         frm.Close()
     End Sub
 
-    ' J14: a record without a card (as an import may write it) opens and shows its details with
+    ' A record without a card (as an import may write it) opens and shows its details with
     ' the standard card.
     <Fact>
     Public Sub RecordWithoutCardUsesTheStandardCard()

@@ -2,7 +2,7 @@ Imports myCodes
 
 Public Class RegisterTests
 
-    ' J11: Extras > Register shows the version and that no owner is registered; OK without a key
+    ' Extras > Register shows the version and that no owner is registered; OK without a key
     ' and OK with a key are both refused, and the program stays unregistered.
     <Fact>
     Public Sub RegisterRefusesEveryKey()

@@ -3,7 +3,7 @@ Imports myCodes
 
 Public Class SettingsTests
 
-    ' J6: Program > Settings saves the settings given (passwords that differ are refused) and the
+    ' Program > Settings saves the settings given (passwords that differ are refused) and the
     ' idle timer takes the new time; with safe mode on the window first asks the settings password.
     <Fact>
     Public Sub SettingsAreSavedAndApplied()

@@ -4,7 +4,7 @@ Imports myCodes
 
 Public Class TANListTests
 
-    ' J16: the TAN list (frm_Main's TAN button) makes a list whose TANs are entered in
+    ' The TAN list (frm_Main's TAN button) makes a list whose TANs are entered in
     ' frm_TANItems' edit mode, uses one in its use mode, refuses a second list unregistered and
     ' deletes the list with its TANs.
     <Fact>

@@ -1,5 +1,5 @@
 ' Stand-in for System.Data.SqlServerCe (SQL Server Compact): command, parameters, data reader and
-' data adapter, handed on to Mono.Data.Sqlite (spec/sql.md §5 B2, B4, B6). Every execution runs
+' data adapter, handed on to Mono.Data.Sqlite. Every execution runs
 ' the translated SQL (SqlCeSql.vb) on a fresh SqliteCommand, so a command may run again or change
 ' while a reader it gave is still open.
 

@@ -1,11 +1,12 @@
 ' Stand-in for System.Data.SqlServerCe (SQL Server Compact): connection, transaction, engine and
-' errors, handed on to SQLite through Mono.Data.Sqlite (spec/sql.md §5 B1-B3, B5, B6).
+' errors, handed on to SQLite through Mono.Data.Sqlite.
 ' The password of a database is kept in the file as a salted SHA-256 hash (table CePassword) and
 ' checked at Open; a file made without one opens with any password. A command without a
 ' transaction runs in autocommit; the SQLite transaction begins only when a command that carries
 ' one executes (a command without one run after that, before Commit/Rollback, joins it).
 ' Not done: encrypting the file's bytes (the data is stored in plain text),
-' the pre-1.3 upgrade DDL, T8 (case-insensitive collation), T9.
+' the pre-1.3 upgrade DDL, case-insensitive comparison and sorting of text, a tie-break for
+' ORDER BY TimeStamp DESC.
 
 Imports System.IO
 Imports Mono.Data.Sqlite

@@ -1,8 +1,9 @@
 ' Stand-in for System.Data.SqlServerCe (SQL Server Compact): the SQL rewrite.
 ' The statements the program writes for SQL CE are turned into SQLite statements at execution
-' time (spec/sql.md §5 T1-T6); string literals are kept whole and never looked into, except
+' time; string literals are kept whole and never looked into, except
 ' that a datetime literal for a datetime column is rewritten to ISO text.
-' Not done: T8 (case-insensitive collation), T9, the pre-1.3 upgrade DDL.
+' Not done: case-insensitive comparison and sorting of text, a tie-break for ORDER BY TimeStamp DESC,
+' the pre-1.3 upgrade DDL.
 
 Namespace System.Data.SqlServerCe
 
@@ -11,7 +12,7 @@ Namespace System.Data.SqlServerCe
         ' NEWID(): lowercase "D" GUID text; GETDATE(): local time with milliseconds.
         Private Const NewGuidSql As String = "(lower(hex(randomblob(4))||'-'||hex(randomblob(2))||'-'||hex(randomblob(2))||'-'||hex(randomblob(2))||'-'||hex(randomblob(6))))"
         Private Const NowSql As String = "(strftime('%Y-%m-%d %H:%M:%f','now','localtime'))"
-        ' The program's datetime columns (spec/sql.md §4).
+        ' The program's datetime columns.
         Private ReadOnly DateColumns As String() = {"UNLOCKTIME", "LASTSYNC", "TIMESTAMP", "USEDTIME"}
 
         Friend Function Translate(ByVal Sql As String) As String
@@ -26,7 +27,7 @@ Namespace System.Data.SqlServerCe
                 w.Add(t(i).ToUpperInvariant)
             Next
             Dim n As Integer = s.Count
-            ' T6 for INSERT: the datetime literals in VALUES, by the position of their column.
+            ' INSERT: the datetime literals in VALUES, by the position of their column.
             Dim insertDates As New List(Of Integer)
             If n > 0 AndAlso w(0) = "INSERT" Then
                 Dim cols As New List(Of String)
@@ -57,20 +58,20 @@ Namespace System.Data.SqlServerCe
             For k As Integer = 0 To n - 1
                 Select Case w(k)
                     Case "ROWGUIDCOL"
-                        ' T1
+                        ' SQLite has no ROWGUIDCOL.
                         t(s(k)) = ""
                     Case "NEWID", "GETDATE"
-                        ' T2, T3, T4
+                        ' NEWID() and GETDATE(), in a column's DEFAULT or in a statement.
                         If k + 2 < n AndAlso w(k + 1) = "(" AndAlso w(k + 2) = ")" Then
                             t(s(k)) = If(w(k) = "NEWID", NewGuidSql, NowSql)
                             t(s(k + 1)) = ""
                             t(s(k + 2)) = ""
                         End If
                     Case "DELETE"
-                        ' T5
+                        ' SQL CE's DELETE <table> without FROM.
                         If k = 0 AndAlso n > 1 AndAlso w(1) <> "FROM" Then t(s(k)) = "DELETE FROM"
                     Case Else
-                        ' T6: DEFAULT of a datetime column, col = '..' of a datetime column, INSERT values.
+                        ' Datetime literals to ISO text: DEFAULT of a datetime column, col = '..' of a datetime column, INSERT values.
                         If w(k).StartsWith("'") AndAlso k >= 2 AndAlso _
                             ((w(k - 1) = "DEFAULT" AndAlso w(k - 2) = "DATETIME") OrElse _
                              (w(k - 1) = "=" AndAlso Array.IndexOf(DateColumns, w(k - 2)) >= 0) OrElse _
