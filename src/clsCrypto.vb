@@ -82,11 +82,11 @@ Public Class clsCrypto
         ByVal PassPhrase As String, _
         ByVal Data As Byte()) As String
 
-        Dim BytedDat As Byte()
-        BytedDat = Decrypt(PassPhrase, Data)
+        Dim bytDecrypted As Byte()
+        bytDecrypted = Decrypt(PassPhrase, Data)
 
         Try
-            DecryptW = System.Text.Encoding.Unicode.GetString(BytedDat, 0, BytedDat.Length)
+            DecryptW = System.Text.Encoding.Unicode.GetString(bytDecrypted, 0, bytDecrypted.Length)
         Catch ex As Exception
             DecryptW = ""
         End Try
@@ -157,7 +157,7 @@ Public Class clsCrypto
             End If
 
             If Not WinApi.CryptDeriveKey(hProv, _
-            WinApi.CALG_RC2, hHash, 1, Key) Then
+            WinApi.CALG_RC2, hHash, WinApi.CRYPT_EXPORTABLE, Key) Then
                 Failed("CryptDeriveKey")
             End If
 

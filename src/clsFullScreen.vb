@@ -35,7 +35,7 @@ Public Class clsFullScreen
             ' http://support.microsoft.com/default.aspx?scid=kb;en-us;Q300099
             ' Capture hwnd weil Borderstyle auch hwnd verändert
             .Capture = True
-            hWnd = myCodes.clsFullScreen.GetCapture
+            hWnd = GetCapture()
             .Capture = False
             .ControlBox = False
             .MaximizeBox = False
@@ -43,8 +43,8 @@ Public Class clsFullScreen
             .WindowState = FormWindowState.Maximized
         End With
 
-        SHFullScreen(hWnd, myCodes.clsFullScreen.SHFS_HIDETASKBAR)
-        SHFullScreen(hWnd, myCodes.clsFullScreen.SHFS_HIDESIPBUTTON)
-        SHFullScreen(hWnd, myCodes.clsFullScreen.SHFS_HIDESTARTICON)
+        SHFullScreen(hWnd, SHFS_HIDETASKBAR)
+        SHFullScreen(hWnd, SHFS_HIDESIPBUTTON)
+        SHFullScreen(hWnd, SHFS_HIDESTARTICON)
     End Sub
 End Class

@@ -84,7 +84,7 @@ Public Class cls_FirstRun
             ' then returns False without opening a connection.
             Return False
         Finally
-            If (Not (dbSQL) Is Nothing) Then
+            If Not dbSQL Is Nothing Then
                 dbSQL.Dispose()
                 dbSQL = Nothing
             End If
@@ -186,7 +186,7 @@ Public Class cls_FirstRun
             MessageBox.Show(cSQLEx.Message)
             Return False
         Finally
-            If (Not (cmdSQL) Is Nothing) Then
+            If Not cmdSQL Is Nothing Then
                 cmdSQL.Dispose()
             End If
             cmdSQL = Nothing
@@ -250,7 +250,7 @@ Public Class cls_FirstRun
             MessageBox.Show(cSQLEx.Message)
             Return False
         Finally
-            If (Not (cmdSQL) Is Nothing) Then
+            If Not cmdSQL Is Nothing Then
                 cmdSQL.Dispose()
             End If
             cmdSQL = Nothing

@@ -26,12 +26,12 @@ Public Class cls_IdleTimer
     Private m_timer, m_suspendtimer As New System.Windows.Forms.Timer()
     Private m_baseTime As Date
 
-    Public Sub New(ByVal TimoutInterval As Integer)
+    Public Sub New(ByVal TimeoutInterval As Integer)
         ' Add the event handler (when timer elapses, call the 
         ' TimerProc function to process the event)
         AddHandler m_timer.Tick, AddressOf TimerProc
         ' The interval is given in seconds, so 300 becomes 300000 ms.
-        m_timer.Interval = TimoutInterval * 1000 ' user supplied
+        m_timer.Interval = TimeoutInterval * 1000 ' user supplied
         ' property in seconds -> milliseconds
         m_timer.Enabled = True
 

@@ -36,7 +36,7 @@ Public Class cls_ImEx
 
             Try
 
-#Region "add Categories and Kneipps"
+#Region "add Categories and Items"
 
                 cmd1 = New System.Data.SqlServerCe.SqlCeCommand
                 cmd1.CommandType = CommandType.Text
@@ -231,7 +231,7 @@ Public Class cls_ImEx
         dsetData.ReadXml(File)
 
         Dim MySQLITrans As System.Data.SqlServerCe.SqlCeTransaction = cnSQL.BeginTransaction
-        Dim CardGUID As String
+        Dim CategoryGUID As String
         Dim cmd1 As System.Data.SqlServerCe.SqlCeCommand
         Dim cmd2 As System.Data.SqlServerCe.SqlCeCommand
 
@@ -260,9 +260,9 @@ Public Class cls_ImEx
                 ' If an item names a category found neither in the database nor in the file,
                 ' ExecuteScalar returns Nothing and ToString throws. The whole import is then
                 ' rolled back.
-                CardGUID = cmd2.ExecuteScalar.ToString
+                CategoryGUID = cmd2.ExecuteScalar.ToString
 
-                Dim CMDComplete As String = "INSERT INTO Item (Category, Card, Field00, Field01, Field02, Field03, Field04, Field05, Field06, Field07, Field08, Field09, Field10, Field11, Field12, Field13, Field14, Field15, Field16, Field17, Field18, Field19) VALUES (" & "'" & CardGUID & "', '" & row1("Card").ToString.Replace("'", "''") & "'"
+                Dim CMDComplete As String = "INSERT INTO Item (Category, Card, Field00, Field01, Field02, Field03, Field04, Field05, Field06, Field07, Field08, Field09, Field10, Field11, Field12, Field13, Field14, Field15, Field16, Field17, Field18, Field19) VALUES (" & "'" & CategoryGUID & "', '" & row1("Card").ToString.Replace("'", "''") & "'"
 
 
                 Dim Count As Integer = 0
@@ -321,9 +321,8 @@ Public Class cls_ImEx
         Dim Container() As String
         Dim InsertSQL As String
         Dim intMax As Integer
-        Dim Card_GUID As String
+        Dim CategoryGUID As String
         Dim strtemp As String
-        Dim strChar As String
         Dim Counter As Integer
         Dim Cmd1 As System.Data.SqlServerCe.SqlCeCommand
         Dim Cmd2 As System.Data.SqlServerCe.SqlCeCommand
@@ -345,8 +344,7 @@ Public Class cls_ImEx
                 Container = strtemp.Split("|"c)
                 Counter += 1
 
-                strChar = "'"
-                strtemp = Container(0).Trim(strChar.ToString)
+                strtemp = Container(0).Trim("'"c)
 
                 intMax = Container.GetUpperBound(0)
                 Cmd1.CommandText = "SELECT GUID FROM Category WHERE Name = '" & strtemp.Replace("'", "''") & "'"
@@ -356,20 +354,20 @@ Public Class cls_ImEx
                     ' The new category's GUID is taken as the newest row by TimeStamp, as in the
                     ' lite import. The same ordering rule applies.
                     Cmd2.CommandText = "SELECT GUID FROM Category ORDER BY TimeStamp DESC"
-                    Card_GUID = Cmd2.ExecuteScalar.ToString
+                    CategoryGUID = Cmd2.ExecuteScalar.ToString
                 Else
                     ' The same scalar query runs again to fetch the existing category's GUID.
-                    Card_GUID = Cmd1.ExecuteScalar.ToString
+                    CategoryGUID = Cmd1.ExecuteScalar.ToString
                 End If
 
-                InsertSQL = "INSERT INTO Item (Category, Card, Field00, Field01, Field02, Field03, Field04, Field05, Field06, Field07, Field08, Field09, Field10, Field11, Field12, Field13, Field14, Field15, Field16, Field17, Field18, Field19) VALUES (" & "'" & Card_GUID.ToString & "', '" & intLT.getMessage("lblStandard") & "'"
+                InsertSQL = "INSERT INTO Item (Category, Card, Field00, Field01, Field02, Field03, Field04, Field05, Field06, Field07, Field08, Field09, Field10, Field11, Field12, Field13, Field14, Field15, Field16, Field17, Field18, Field19) VALUES (" & "'" & CategoryGUID & "', '" & intLT.getMessage("lblStandard") & "'"
                 ' For example, "Bank;PIN;1234" gives intMax 2. Container(1) and Container(2) fill
                 ' Field00 and Field01, the loop leaves i at 3, and the padding adds 18 empty
                 ' values for Field02 to Field19. Container(1) to Container(20) map to Field00 to
                 ' Field19; a line with more values gives an insert that fails, and nothing is
                 ' imported.
                 For i = 1 To intMax
-                    InsertSQL &= ", '" & Container(i).ToString.Replace("'", "''") & "'"
+                    InsertSQL &= ", '" & Container(i).Replace("'", "''") & "'"
                 Next
                 While i < 21
                     InsertSQL &= ", ''"
@@ -431,19 +429,19 @@ Public Class cls_ImEx
         Try
             Dim x As Integer
             sb.Append("<?xml version=" & Chr(34) & "1.0" & Chr(34) & " encoding=" & Chr(34) & "utf-8" & Chr(34) & "?>")
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append("<myCodesExport>")
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append(" <Export>")
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append("     <Safe>" & XMLEscape(clsSettings.SafeGetActive(Nothing, False, "")) & "</Safe>")
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append("     <Date>" & Date.Now.ToLongDateString & "</Date>")
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append("     <Time>" & Date.Now.ToLongTimeString & "</Time>")
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append(" </Export>")
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
 
             cmd1 = New System.Data.SqlServerCe.SqlCeCommand
             cmd1.CommandType = CommandType.Text
@@ -458,15 +456,15 @@ Public Class cls_ImEx
             'Kategorien
             While srdr1.Read
                 sb.Append("<Categories>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("     <Name>" & XMLEscape(srdr1("Name").ToString) & "</Name>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("     <Description>" & XMLEscape(srdr1("Description").ToString) & "</Description>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("     <CardDefault>" & XMLEscape(srdr1("CardDefault").ToString) & "</CardDefault>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("</Categories>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
             End While
             srdr1.Close()
             cmd2.CommandText = "SELECT * FROM Item"
@@ -479,11 +477,11 @@ Public Class cls_ImEx
                 srdr1 = cmd1.ExecuteReader
                 srdr1.Read()
                 sb.Append("<Items>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("     <Category>" & XMLEscape(srdr1("Name").ToString) & "</Category>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("     <Card>" & XMLEscape(srdr2("Card").ToString) & "</Card>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 srdr1.Close()
                 ' Only as many fields as the card's FieldCount are written. A FieldCount of 3
                 ' writes Field00 to Field02, and any values above that are not exported.
@@ -491,10 +489,10 @@ Public Class cls_ImEx
                     ' Field numbers are padded to two digits, so x = 7 gives Field07, matching the
                     ' column names.
                     sb.Append("     <Field" & x.ToString.PadLeft(2, "0"c) & ">" & XMLEscape(srdr2("Field" & x.ToString.PadLeft(2, "0"c)).ToString) & "</Field" & x.ToString.PadLeft(2, "0"c) & ">")
-                    sb.Append((vbNewLine))
+                    sb.Append(vbNewLine)
                 Next
                 sb.Append("</Items>")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
             End While
             srdr2.Close()
 
@@ -550,11 +548,11 @@ Public Class cls_ImEx
         Dim drow As DataRow
         Try
             sb.Append(intLT.getMessage("lblDatabase") & ":" & vbTab & clsSettings.SafeGetActive(Nothing, False, ""))
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append(intLT.getMessage("lblExportDate") & ":" & vbTab & Date.Now.ToLongDateString)
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append(intLT.getMessage("lblExportTime") & ":" & vbTab & Date.Now.ToLongTimeString)
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
 
             Dim x As Integer
 
@@ -570,13 +568,13 @@ Public Class cls_ImEx
             'Kategorien
             While srdr1.Read
                 sb.Append("################################")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append(intLT.getMessage("lblName") & ":" & vbTab & srdr1("Name").ToString)
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append(intLT.getMessage("lblDescription") & ":" & vbTab & srdr1("Description").ToString)
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("_________________________________")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 ' The item reader runs while the category reader is still open on the same
                 ' connection.
                 cmd2.CommandText = "SELECT * FROM Item WHERE Category = '" & srdr1("GUID").ToString & "' ORDER BY Field00"
@@ -586,10 +584,10 @@ Public Class cls_ImEx
                     drow = clsSettings.CardsGetCard(srdr2("Card").ToString)
                     For x = 0 To CType(drow("FieldCount"), Integer) - 1
                         sb.Append(drow("Field" & x.ToString.PadLeft(2, "0"c)).ToString & ":" & vbTab & srdr2("Field" & x.ToString.PadLeft(2, "0"c)).ToString)
-                        sb.Append((vbNewLine))
+                        sb.Append(vbNewLine)
                     Next
                     sb.Append("---------------------------------")
-                    sb.Append((vbNewLine))
+                    sb.Append(vbNewLine)
                     drow = Nothing
                 End While
                 srdr2.Close()
@@ -643,11 +641,11 @@ Public Class cls_ImEx
 
         Try
             sb.Append(intLT.getMessage("lblTANLists") & ":" & vbTab & clsSettings.SafeGetActive(Nothing, False, ""))
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append(intLT.getMessage("lblExportDate") & ":" & vbTab & Date.Now.ToLongDateString)
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
             sb.Append(intLT.getMessage("lblExportTime") & ":" & vbTab & Date.Now.ToLongTimeString)
-            sb.Append((vbNewLine))
+            sb.Append(vbNewLine)
 
             cmd1 = New System.Data.SqlServerCe.SqlCeCommand
             cmd1.CommandType = CommandType.Text
@@ -661,33 +659,33 @@ Public Class cls_ImEx
             'Kategorien
             While srdr1.Read
                 sb.Append("################################")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append(intLT.getMessage("lblName") & ":" & vbTab & srdr1("ListName").ToString)
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append(intLT.getMessage("lblListID") & ":" & vbTab & srdr1("ListID").ToString)
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append(intLT.getMessage("lblAccount") & ":" & vbTab & srdr1("Account").ToString)
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 sb.Append("_________________________________")
-                sb.Append((vbNewLine))
+                sb.Append(vbNewLine)
                 cmd2.CommandText = "SELECT * FROM TANItems WHERE ListID = '" & srdr1("GUID").ToString & "' ORDER BY TANID"
                 srdr2 = cmd2.ExecuteReader
                 'Daten
                 While srdr2.Read
                     sb.Append(intLT.getMessage("lblTANID") & ":" & vbTab & srdr2("TANID").ToString)
-                    sb.Append((vbNewLine))
+                    sb.Append(vbNewLine)
                     sb.Append(intLT.getMessage("lblTAN") & ":" & vbTab & srdr2("TAN").ToString)
-                    sb.Append((vbNewLine))
+                    sb.Append(vbNewLine)
                     ' A UsedTime equal to SqlDateTime.MinValue is treated as not used. UsedTime
                     ' must not be NULL, because CType on DBNull throws and fails the export.
                     If CType(srdr2("UsedTime"), Date) <> System.Data.SqlTypes.SqlDateTime.MinValue.Value Then
                         sb.Append(intLT.getMessage("lblTANUsedDate") & ":" & vbTab & srdr2("UsedTime").ToString)
-                        sb.Append((vbNewLine))
+                        sb.Append(vbNewLine)
                         sb.Append(intLT.getMessage("lblTANUsedFor") & ":" & vbTab & srdr2("UsedFor").ToString)
-                        sb.Append((vbNewLine))
+                        sb.Append(vbNewLine)
                     End If
                     sb.Append("---------------------------------")
-                    sb.Append((vbNewLine))
+                    sb.Append(vbNewLine)
                 End While
                 srdr2.Close()
             End While

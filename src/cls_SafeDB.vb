@@ -237,10 +237,10 @@ Public Class cls_SafeDB
     End Function
 
     ''' <summary>
-    ''' ConnectionState.Closed is 0. Reopening always uses the password-less overload.
+    ''' Reopening always uses the password-less overload.
     ''' </summary>
     Public Sub SafeReOpen()
-        If CONNECTIONSTATUS = 0 Then
+        If CONNECTIONSTATUS = ConnectionState.Closed Then
             SafeOpen()
         End If
     End Sub

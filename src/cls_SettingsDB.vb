@@ -171,7 +171,7 @@ Public Class cls_SettingsDB
                 .Close()
             End With
             If _DESKAVAIL And DESKLASTSYNC.AddDays(42) < DateTime.Now Then
-                cmSQL.CommandText = "UPDATE Settings SET DeskAvailable = " & 0
+                cmSQL.CommandText = "UPDATE Settings SET DeskAvailable = 0"
                 cmSQL.ExecuteNonQuery()
                 Me._DESKAVAIL = False
             End If
@@ -191,12 +191,12 @@ Public Class cls_SettingsDB
             cmSQL = New SqlCeCommand
             cmSQL.CommandType = CommandType.Text
             cmSQL.Connection = cnSQL
-            cmSQL.CommandText = "UPDATE Settings SET Password = '" & _PASSWORD.ToString.Replace("'", "''") & _
+            cmSQL.CommandText = "UPDATE Settings SET Password = '" & _PASSWORD.Replace("'", "''") & _
                                 "', SafeMode = " & CInt(_SAFEMODE) & _
                                 ", IdleTime = " & _IDLETIME.ToString & _
                                 ", EnableSound = " & CInt(_SOUND) & _
                                 ", DefaultStorage = '" & _DEFAULTSTORAGE.Replace("'", "''") & _
-                                "', Mode1 = " & _FONTSIZE.ToString & ""
+                                "', Mode1 = " & _FONTSIZE.ToString
             cmSQL.ExecuteNonQuery()
             Return True
         Catch eX As Exception
@@ -806,10 +806,10 @@ Public Class cls_SettingsDB
     Public Function SafeClean(ByVal ID As String, Optional ByVal Pass As String = "", Optional ByRef WrongPass As Boolean = False) As Boolean
         'ID,path outputs active save
         Dim ActSave As String
-        Dim ActPath As String = SafeGetData(ID, ActSave)
+        Dim ActEncrypted As String = SafeGetData(ID, ActSave)
         Dim myEngine As SqlCeEngine
         Try
-            Select Case ActPath
+            Select Case ActEncrypted
                 Case True.ToString
                     myEngine = New SqlCeEngine("Data Source=" & ActSave & ";password=" & Pass & ";encrypt database=TRUE")
                     myEngine.Compact("Data Source=" & ActSave & ".tmp;password=" & Pass & ";encrypt database=TRUE")

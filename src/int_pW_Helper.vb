@@ -79,7 +79,7 @@ Public Class int_pW_Helper
         Dim sysObject As FileSystemInfo
         Dim fsiArray As FileSystemInfo()
         Dim lstDirList As New ArrayList
-        Dim attrDirectory As FileAttributes = CType(FileAttributes.Directory Or FileAttributes.Temporary, FileAttributes)
+        Dim attrDirectory As FileAttributes = FileAttributes.Directory Or FileAttributes.Temporary
         Dim lngTopBound As Integer
         Dim lngCounter As Integer
         Dim strDirList() As String
