@@ -136,7 +136,7 @@ Public Class frm_CardImEx
 
                 tbarMain.Buttons(2).Pushed = False
             Case TBAR.Lock
-                [Lock]()
+                Lock()
         End Select
     End Sub
 

@@ -200,7 +200,6 @@ Partial Public Class frm_Category
                 e.item.Text = e.item.Text.ToUpper
             End If
         End If
-        Dim sender_name As String = e.Name
     End Sub
 
     Private Sub dtvCategory_ItemClick(ByVal sender As Object, ByVal e As Resco.Controls.ItemEventArgs) Handles dtvCategory.ItemClick

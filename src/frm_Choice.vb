@@ -763,26 +763,26 @@ Partial Public Class frm_Choice
                                         If IO.File.Exists(e.DataRow(2).ToString.Split(vbNewLine)(0)) = True Or Not IO.Directory.Exists(e.DataRow(2).ToString.Split(vbNewLine)(0).Replace(e.DataRow(2).ToString.Split(vbNewLine)(0).Split("\")(e.DataRow(2).ToString.Split(vbNewLine)(0).Split("\").Length - 1), "").TrimEnd(CType("\", Char))) Then
                                             Cursor.Current = Cursors.Default
                                             MessageBox.Show(intLT.getMessage("msgInf_FileFolder"), intLT.getMessage("msgCapt_Notice"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
-                                            Dim dlgOpen As New SaveFileDialog
-                                            dlgOpen.FileName = e.DataRow(2).ToString.Split(vbNewLine)(0)
+                                            Dim dlgSave As New SaveFileDialog
+                                            dlgSave.FileName = e.DataRow(2).ToString.Split(vbNewLine)(0)
                                             ' The filter is built from the extension: "report.pdf"
                                             ' gives "pdf|*.pdf".
-                                            dlgOpen.Filter = dlgOpen.FileName.Split(".")(dlgOpen.FileName.Split(".").Length - 1).Replace(".", "") & "|*." & dlgOpen.FileName.Split(".")(dlgOpen.FileName.Split(".").Length - 1).Replace(".", "")
+                                            dlgSave.Filter = dlgSave.FileName.Split(".")(dlgSave.FileName.Split(".").Length - 1).Replace(".", "") & "|*." & dlgSave.FileName.Split(".")(dlgSave.FileName.Split(".").Length - 1).Replace(".", "")
 
                                             ' Repeats until the dialog is cancelled or
                                             ' FileEditPath accepts the new path. A rejected path
                                             ' plays the disabled sound and the dialog opens again.
                                             Do
-                                                If dlgOpen.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
-                                                dlgOpen.FileName = dlgOpen.FileName.Replace("/", "\")
+                                                If dlgSave.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+                                                dlgSave.FileName = dlgSave.FileName.Replace("/", "\")
                                                 ' Any file at the chosen path is deleted before the
                                                 ' stored path is changed.
-                                                If IO.File.Exists(dlgOpen.FileName) Then IO.File.Delete(dlgOpen.FileName)
-                                                If clsSafe.FileEditPath(e.DataRow(0).ToString, dlgOpen.FileName) = True Then
+                                                If IO.File.Exists(dlgSave.FileName) Then IO.File.Delete(dlgSave.FileName)
+                                                If clsSafe.FileEditPath(e.DataRow(0).ToString, dlgSave.FileName) = True Then
                                                     If clsSafe.FileCheckOut(e.DataRow(0).ToString) = True Then
 
-                                                        If MessageBox.Show(String.Format(intLT.getMessage("msgInf_FileCheckedOut"), dlgOpen.FileName), intLT.getMessage("msgCapt_Notice"), MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
-                                                            OpenNETCF.Diagnostics.Process.Start(dlgOpen.FileName, "")
+                                                        If MessageBox.Show(String.Format(intLT.getMessage("msgInf_FileCheckedOut"), dlgSave.FileName), intLT.getMessage("msgCapt_Notice"), MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
+                                                            OpenNETCF.Diagnostics.Process.Start(dlgSave.FileName, "")
                                                         End If
                                                         LoadData()
                                                     End If

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Partial Class frm_DB
-#Region "Fom-Designer-Code"
+#Region "Form-Designer-Code"
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents mnuMain As System.Windows.Forms.MainMenu
@@ -24,20 +24,20 @@ Partial Class frm_DB
     'Do not modify it using the code editor.
     Private Sub InitializeComponent()
 
+        Dim DelimiterName As Resco.Controls.Item
+        Dim DelimiterStorage As Resco.Controls.Item
         Dim Delimiter01 As Resco.Controls.Item
-        Dim Delimiter03 As Resco.Controls.Item
         Dim Delimiter02 As Resco.Controls.Item
-        Dim Delimiter04 As Resco.Controls.Item
         Dim dtvchkSafe As Resco.Controls.ItemCheckBox
         Dim dtvcbxStorage As Resco.Controls.ItemComboBox
         Dim dtvtxtName As Resco.Controls.ItemTextBox = New Resco.Controls.ItemTextBox()
-        Delimiter01 = New Resco.Controls.Item()
+        DelimiterName = New Resco.Controls.Item()
         dtvcbxStorage = New Resco.Controls.ItemComboBox()
-        Delimiter03 = New Resco.Controls.Item()
+        DelimiterStorage = New Resco.Controls.Item()
         dtvchkSafe = New Resco.Controls.ItemCheckBox()
-        Delimiter02 = New Resco.Controls.Item()
+        Delimiter01 = New Resco.Controls.Item()
         Dim dtvtxtPass As Resco.Controls.ItemTextBox = New Resco.Controls.ItemTextBox()
-        Delimiter04 = New Resco.Controls.Item()
+        Delimiter02 = New Resco.Controls.Item()
         Dim dtvtxtPassRep As Resco.Controls.ItemTextBox = New Resco.Controls.ItemTextBox()
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frm_DB))
         Me.mnuMain = New System.Windows.Forms.MainMenu()
@@ -61,18 +61,18 @@ Partial Class frm_DB
         dtvtxtName.MaxLength = 256
         dtvtxtName.Name = "dtvtxtName"
         dtvtxtName.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
-        Delimiter01.Enabled = False
-        Delimiter01.Height = 4
-        Delimiter01.ItemBorder = Resco.Controls.ItemBorder.None
+        DelimiterName.Enabled = False
+        DelimiterName.Height = 4
+        DelimiterName.ItemBorder = Resco.Controls.ItemBorder.None
         dtvcbxStorage.DropDownStyle = Resco.Controls.RescoComboBoxStyle.DropDownList
         dtvcbxStorage.Label = "dtvcbxStorage"
         dtvcbxStorage.LabelAlignment = System.Windows.Forms.HorizontalAlignment.Left
         dtvcbxStorage.LabelFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
         dtvcbxStorage.Name = "dtvcbxStorage"
         dtvcbxStorage.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
-        Delimiter03.Enabled = False
-        Delimiter03.Height = 4
-        Delimiter03.ItemBorder = Resco.Controls.ItemBorder.None
+        DelimiterStorage.Enabled = False
+        DelimiterStorage.Height = 4
+        DelimiterStorage.ItemBorder = Resco.Controls.ItemBorder.None
         dtvchkSafe.Checked = True
         dtvchkSafe.Label = "dtvchkSafe"
         dtvchkSafe.LabelAlignment = System.Windows.Forms.HorizontalAlignment.Left
@@ -82,10 +82,10 @@ Partial Class frm_DB
         dtvchkSafe.Text = ""
         dtvchkSafe.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
         dtvchkSafe.ThreeState = False
-        Delimiter02.Enabled = False
-        Delimiter02.Height = 4
-        Delimiter02.ItemBorder = Resco.Controls.ItemBorder.None
-        Delimiter02.Name = "Delimiter01"
+        Delimiter01.Enabled = False
+        Delimiter01.Height = 4
+        Delimiter01.ItemBorder = Resco.Controls.ItemBorder.None
+        Delimiter01.Name = "Delimiter01"
         dtvtxtPass.Label = "dtvtxtPass"
         dtvtxtPass.LabelAlignment = System.Windows.Forms.HorizontalAlignment.Left
         dtvtxtPass.LabelFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
@@ -93,10 +93,10 @@ Partial Class frm_DB
         dtvtxtPass.Name = "dtvtxtPass"
         dtvtxtPass.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         dtvtxtPass.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
-        Delimiter04.Enabled = False
-        Delimiter04.Height = 4
-        Delimiter04.ItemBorder = Resco.Controls.ItemBorder.None
-        Delimiter04.Name = "Delimiter02"
+        Delimiter02.Enabled = False
+        Delimiter02.Height = 4
+        Delimiter02.ItemBorder = Resco.Controls.ItemBorder.None
+        Delimiter02.Name = "Delimiter02"
         dtvtxtPassRep.Label = "dtvtxtPassRep"
         dtvtxtPassRep.LabelAlignment = System.Windows.Forms.HorizontalAlignment.Left
         dtvtxtPassRep.LabelFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
@@ -105,13 +105,13 @@ Partial Class frm_DB
         dtvtxtPassRep.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         dtvtxtPassRep.TextFont = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
         Me.dtvDB.Items.Add(dtvtxtName)
-        Me.dtvDB.Items.Add(Delimiter01)
+        Me.dtvDB.Items.Add(DelimiterName)
         Me.dtvDB.Items.Add(dtvcbxStorage)
-        Me.dtvDB.Items.Add(Delimiter03)
+        Me.dtvDB.Items.Add(DelimiterStorage)
         Me.dtvDB.Items.Add(dtvchkSafe)
-        Me.dtvDB.Items.Add(Delimiter02)
+        Me.dtvDB.Items.Add(Delimiter01)
         Me.dtvDB.Items.Add(dtvtxtPass)
-        Me.dtvDB.Items.Add(Delimiter04)
+        Me.dtvDB.Items.Add(Delimiter02)
         Me.dtvDB.Items.Add(dtvtxtPassRep)
         Me.dtvDB.LabelWidth = 80
         Me.dtvDB.Location = New System.Drawing.Point(0, 36)

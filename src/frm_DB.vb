@@ -26,7 +26,7 @@ Partial Public Class frm_DB
         strEditID = RecordID
 
     End Sub
-    Private Sub frm_Choice_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frm_DB_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Cursor.Current = Cursors.WaitCursor
 

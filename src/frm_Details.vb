@@ -52,8 +52,7 @@ Public Class frm_Details
         '  --->>  EREIGNISPROGRAMMIERUNG
         '  OEFFNET das Form
 
-        Dim lClsFullScreen As New clsFullScreen(Me)
-        clsFS = lClsFullScreen
+        clsFS = New clsFullScreen(Me)
 
         '------- Kramen
         AddHandler modMain.Locked, AddressOf LockScreen

@@ -12,8 +12,8 @@ Partial Class frm_ImEx
     Friend WithEvents dtvImEx As Resco.Controls.DetailView
     Friend WithEvents pnlImEx As System.Windows.Forms.Panel
 
-    'Hinweis: Die folgende Prozedur ist für den MyBase.Designer erforderlich.
-    'Sie kann mit dem MyBase.Designer geändert werden.
+    'Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.
+    'Sie kann mit dem Windows Form-Designer geändert werden.
     'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
     Private Sub InitializeComponent()
         Dim dtvcbxAction As New Resco.Controls.ItemComboBox

@@ -245,14 +245,14 @@ Partial Public Class frm_Info
                 SoundHint(SOUNDTYPE.MENUOPEN)
                 If Not clsSafe Is Nothing Then
                     ' Only when clsSafe.SAFE is set do the help texts include the lock command,
-                    ' with toolbar type 8 instead of 9.
+                    ' with toolbar type CANCELOKHELPLOCK instead of CANCELOKHELP.
                     If clsSafe.SAFE Then
-                        modMain.ShowHelp(Nothing, modMain.frmLogIn.limgSmall, CType(8, modMain.TBARTYPE), "lblHelpCaption", New String() {"Help_Info1", "Help_Info2", "Help_Info3", "Help_cmdCancel", "Help_cmdHelp", "Help_cmdLock"}, False, False)
+                        modMain.ShowHelp(Nothing, modMain.frmLogIn.limgSmall, modMain.TBARTYPE.CANCELOKHELPLOCK, "lblHelpCaption", New String() {"Help_Info1", "Help_Info2", "Help_Info3", "Help_cmdCancel", "Help_cmdHelp", "Help_cmdLock"}, False, False)
                     Else
-                        modMain.ShowHelp(Nothing, modMain.frmLogIn.limgSmall, CType(9, modMain.TBARTYPE), "lblHelpCaption", New String() {"Help_Info1", "Help_Info2", "Help_Info3", "Help_cmdCancel", "Help_cmdHelp"}, False, False)
+                        modMain.ShowHelp(Nothing, modMain.frmLogIn.limgSmall, modMain.TBARTYPE.CANCELOKHELP, "lblHelpCaption", New String() {"Help_Info1", "Help_Info2", "Help_Info3", "Help_cmdCancel", "Help_cmdHelp"}, False, False)
                     End If
                 Else
-                    modMain.ShowHelp(Nothing, modMain.frmLogIn.limgSmall, CType(9, modMain.TBARTYPE), "lblHelpCaption", New String() {"Help_Info1", "Help_Info2", "Help_Info3", "Help_cmdCancel", "Help_cmdHelp"}, False, False)
+                    modMain.ShowHelp(Nothing, modMain.frmLogIn.limgSmall, modMain.TBARTYPE.CANCELOKHELP, "lblHelpCaption", New String() {"Help_Info1", "Help_Info2", "Help_Info3", "Help_cmdCancel", "Help_cmdHelp"}, False, False)
                 End If
                 tbarMain.Buttons(2).Pushed = False
             Case 2

@@ -317,7 +317,7 @@ Partial Public Class frm_Item
             dtvItem.Items("dtvlnkCard").Text = drwItem.Item("Card").ToString
 
             'Add the items to textboxes
-            For i As Integer = 0 To CType(AddFields(CType(drwItem.Item("Card"), String)), Integer) - 1
+            For i As Integer = 0 To AddFields(CType(drwItem.Item("Card"), String)) - 1
                 ' Stored values overwrite any text AddFields carried over, so an edited record
                 ' shows exactly its saved fields.
                 dtvItem.Items("dtvtxtField" & (i).ToString.PadLeft(2, "0"c)).Text = drwItem.Item("Field" & (i).ToString.PadLeft(2, "0"c)).ToString
@@ -434,10 +434,10 @@ Partial Public Class frm_Item
                 If frmChoice.ShowDialog() = Windows.Forms.DialogResult.Yes Then
 
                     '-------- Get the new category
-                    dtvItem.Items("dtvlnkCategory").Text = CType(frmChoice.strID, String)
+                    dtvItem.Items("dtvlnkCategory").Text = frmChoice.strID
                     ' Tag holds the category GUID and Text only its name; the save in Closing
                     ' passes Tag, so both must change together.
-                    dtvItem.Items("dtvlnkCategory").Tag = CType(frmChoice.strGUID, String)
+                    dtvItem.Items("dtvlnkCategory").Tag = frmChoice.strGUID
 
                     'Set scus to first fiel or else....
                     dtvItem.Items("dtvtxtField00").SetFocus()
@@ -460,7 +460,7 @@ Partial Public Class frm_Item
                 If frmChoice.ShowDialog() = Windows.Forms.DialogResult.Yes Then
 
                     '-------- Get the new card
-                    dtvItem.Items("dtvlnkCard").Text = CType(frmChoice.strID, String)
+                    dtvItem.Items("dtvlnkCard").Text = frmChoice.strID
 
                     '-------- Change Item Card
                     AddFields(dtvItem.Items("dtvlnkCard").Text)
@@ -490,8 +490,6 @@ Partial Public Class frm_Item
         'Cancel if user wants to return to previous form
         'Allow return only is fields are filed corectly
         'Cancel is something is wrong with assigned items
-
-        Dim bCancel As Boolean = True
 
         'Cancel closing from this form, ff Currently locked
         If clsSafe.LOCKED = True Then

@@ -24,7 +24,7 @@ Public Class frm_LogIn
 #Region " Active DB "
     Private strPathActiveDB As String
     Private bSafeActiveDB As Boolean
-    Private strSafeActiveDB As String
+    Private strIDActiveDB As String
 #End Region
 
     Public Sub New()
@@ -96,19 +96,17 @@ Public Class frm_LogIn
 
 #Region " Sprache "
     Private Sub LoadText()
-        Dim intLang As int_pW_LanguageText = intLT
         'Menus
-        mitDatabase.Text = intLang.getMessage("mitDatabase")
-        mitProgram.Text = intLang.getMessage("mitProgram")
-        mitExtras.Text = intLang.getMessage("mitExtras")
-        Me.lblLogInHeader.Text = intLang.getMessage("lblLogInHeader")
-        Me.cmdSelectDB.Text = intLang.getMessage("cmdSelectDB")
-        Me.cmdAddDB.Text = intLang.getMessage("cmdAddDB")
-        Me.cmdLogIn.Text = intLang.getMessage("cmdLogIn")
+        mitDatabase.Text = intLT.getMessage("mitDatabase")
+        mitProgram.Text = intLT.getMessage("mitProgram")
+        mitExtras.Text = intLT.getMessage("mitExtras")
+        Me.lblLogInHeader.Text = intLT.getMessage("lblLogInHeader")
+        Me.cmdSelectDB.Text = intLT.getMessage("cmdSelectDB")
+        Me.cmdAddDB.Text = intLT.getMessage("cmdAddDB")
+        Me.cmdLogIn.Text = intLT.getMessage("cmdLogIn")
         'DetailView
-        dtvLogIn.Items("dtvtxtPassword").Label = intLang.getMessage("dtvLogIntxtPassword")
-        dtvLogIn.Items("dtvtxtDatabase").Label = intLang.getMessage("dtvLogIntxtDatabase")
-        intLang = Nothing
+        dtvLogIn.Items("dtvtxtPassword").Label = intLT.getMessage("dtvLogIntxtPassword")
+        dtvLogIn.Items("dtvtxtDatabase").Label = intLT.getMessage("dtvLogIntxtDatabase")
     End Sub
 #End Region
 
@@ -116,7 +114,7 @@ Public Class frm_LogIn
         ' This is called again after every dialog that can change the active database. That keeps
         ' the shown name in step with the path, flag and name fields that cmdLogIn_Click passes to
         ' cls_SafeDB.
-        dtvLogIn.Items("dtvtxtDatabase").Text = clsSettings.SafeGetActive(strPathActiveDB, bSafeActiveDB, strSafeActiveDB)
+        dtvLogIn.Items("dtvtxtDatabase").Text = clsSettings.SafeGetActive(strPathActiveDB, bSafeActiveDB, strIDActiveDB)
         If dtvLogIn.Items("dtvtxtDatabase").Text = "" Then
             'Clear Password
             dtvLogIn.Items("dtvtxtPassword").Text = ""
@@ -336,7 +334,7 @@ Public Class frm_LogIn
                 Select Case e.RowIndex
                     Case 0 'FirstSteps
                         Cursor.Current = Cursors.WaitCursor
-                        ShowHelp(Me.Menu, limgSmall, CType(0, TBARTYPE), "mitExtrasFirstSteps", New String() {"Help_FirstSteps1", "Help_FirstSteps2", "Help_FirstSteps3", "Help_FirstSteps4", "Help_FirstSteps5", "Help_FirstSteps6", "Help_FirstSteps7", "Help_FirstSteps8", "Help_FirstSteps9", "Help_FirstSteps10", "Help_FirstSteps11", "Help_FirstSteps12", "Help_FirstSteps13"}, False, True)
+                        ShowHelp(Me.Menu, limgSmall, TBARTYPE.HELP, "mitExtrasFirstSteps", New String() {"Help_FirstSteps1", "Help_FirstSteps2", "Help_FirstSteps3", "Help_FirstSteps4", "Help_FirstSteps5", "Help_FirstSteps6", "Help_FirstSteps7", "Help_FirstSteps8", "Help_FirstSteps9", "Help_FirstSteps10", "Help_FirstSteps11", "Help_FirstSteps12", "Help_FirstSteps13"}, False, True)
                         'Zurück
                         Me.tbarMain.Buttons.Item(0).Pushed = False
                     Case 1 'Colors
@@ -375,7 +373,7 @@ Public Class frm_LogIn
             Case 0 'help
                 Cursor.Current = Cursors.WaitCursor
                 SoundHint(SOUNDTYPE.MENUOPEN)
-                ShowHelp(Me.Menu, limgSmall, CType(0, TBARTYPE), "lblHelpCaption", New String() {"Help_LogIn1", "Help_LogIn2", "Help_LogIn3", "Help_LogIn4", "Help_LogIn5", "Help_LogIn6", "Help_cmdHelp"}, False, False)
+                ShowHelp(Me.Menu, limgSmall, TBARTYPE.HELP, "lblHelpCaption", New String() {"Help_LogIn1", "Help_LogIn2", "Help_LogIn3", "Help_LogIn4", "Help_LogIn5", "Help_LogIn6", "Help_cmdHelp"}, False, False)
                 Me.tbarMain.Buttons.Item(0).Pushed = False
         End Select
     End Sub
@@ -433,10 +431,9 @@ Public Class frm_LogIn
     End Sub
 
     Private Sub cmdLogIn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLogIn.Click
-        Dim boolPasswordSafe As Boolean = True
         ' clsSafe is created before the file check and is disposed and set to Nothing at the end
         ' on every path, including when the file is missing.
-        clsSafe = New cls_SafeDB(strPathActiveDB, strSafeActiveDB)
+        clsSafe = New cls_SafeDB(strPathActiveDB, strIDActiveDB)
         'Start Cursor
         Cursor.Current = Cursors.WaitCursor
         'Show child depending on safety
@@ -458,12 +455,11 @@ Public Class frm_LogIn
                     Else
                         MessageBox.Show(intLT.getMessage("msgErr_TryAgain"), intLT.getMessage("msgCapt_Error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                     End If
-                ' boolPasswordSafe is always True here, so this is the Case True branch and
-                ' handles databases that need a password.
-                Case boolPasswordSafe
+                ' Databases that need a password.
+                Case True
                     If dtvLogIn.Items("dtvtxtPassword").Text = "" Then
                         'Message Password not supplied
-                        MessageBox.Show(intLT.getMessage("msginf_PasswordNotSupplied"), intLT.getMessage("msgCapt_Notice"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+                        MessageBox.Show(intLT.getMessage("msgInf_PasswordNotSupplied"), intLT.getMessage("msgCapt_Notice"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                         'Set Focus
                         dtvLogIn.Items("dtvtxtPassword").SetFocus()
                     ElseIf clsSafe.SafeOpen(dtvLogIn.Items("dtvtxtPassword").Text) Then

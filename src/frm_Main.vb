@@ -21,18 +21,18 @@ Inherits System.Windows.Forms.Form
    ''' <summary>
    ''' Dialogs are created fresh for each use and disposed right after ShowDialog returns.
    ''' </summary>
-   Private frmChoice As Global.myCodes.frm_Choice
-   Private frmInfo As Global.myCodes.frm_Info
-   Private frmCards As Global.myCodes.frm_Cards
-   Private frmCardImEx As Global.myCodes.frm_CardImEx
-   Private frmCategory As Global.myCodes.frm_Category
-   Private frmPassword As Global.myCodes.frm_Password
-   Private frmItem As Global.myCodes.frm_Item
-   Private frmDetails As Global.myCodes.frm_Details
-   Private frmFile As Global.myCodes.frm_File
-   Private frmImEx As Global.myCodes.frm_ImEx
-   Private frmPWGen As Global.myCodes.frm_PWGen
-   Private frmTANList As Global.myCodes.frm_TANList
+   Private frmChoice As frm_Choice
+   Private frmInfo As frm_Info
+   Private frmCards As frm_Cards
+   Private frmCardImEx As frm_CardImEx
+   Private frmCategory As frm_Category
+   Private frmPassword As frm_Password
+   Private frmItem As frm_Item
+   Private frmDetails As frm_Details
+   Private frmFile As frm_File
+   Private frmImEx As frm_ImEx
+   Private frmPWGen As frm_PWGen
+   Private frmTANList As frm_TANList
 
    ''' <summary>
    ''' "" means no category is loaded. Adding a record then sends the user to the category chooser
@@ -98,12 +98,12 @@ Inherits System.Windows.Forms.Form
       ' name and style. With FONTSIZE 2, the 9 pt bold title becomes 11 pt and the 12 pt value
       ' becomes 14 pt. The new size is read from the current font, so every run of this code adds
       ' FONTSIZE again.
-      CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, Single), CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
-      CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, Single), CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
-      CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont.Name, CType(CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, Single), CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont.Style)
-      CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, Single), CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
-      CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont.Name, CType(CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, Single), CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont.Style)
-      CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, Single), CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
+      CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, CType(ladvMain.Templates(0).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
+      CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, CType(ladvMain.Templates(1).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
+      CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont.Name, CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, CType(ladvMain.Templates(2).CellTemplates(0), Resco.Controls.TextCell).TextFont.Style)
+      CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, CType(ladvMain.Templates(2).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
+      CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont.Name, CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, CType(ladvMain.Templates(3).CellTemplates(0), Resco.Controls.TextCell).TextFont.Style)
+      CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont = New System.Drawing.Font(CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont.Name, CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont.Size + modMain.clsSettings.FONTSIZE, CType(ladvMain.Templates(3).CellTemplates(1), Resco.Controls.TextCell).TextFont.Style)
 
 
       LoadText()
@@ -157,10 +157,9 @@ Inherits System.Windows.Forms.Form
       If boolFeatureMessage = True Then
          Cursor.Current = Cursors.WaitCursor
          If modMain.clsSafe.SAFE = True Then
-            ' The numeric argument follows the SAFE flag, as it does in the other help calls.
-            ShowHelp(Menu, frmLogIn.limgSmall, 2, "msg_NewFeature", {"Help_NewFeature", "Help_cmdHelp"}, False, False)
+            ShowHelp(Menu, frmLogIn.limgSmall, TBARTYPE.HELPEXITLOCK, "msg_NewFeature", {"Help_NewFeature", "Help_cmdHelp"}, False, False)
          Else
-            ShowHelp(Menu, frmLogIn.limgSmall, 1, "msg_NewFeature", {"Help_NewFeature", "Help_cmdHelp"}, False, False)
+            ShowHelp(Menu, frmLogIn.limgSmall, TBARTYPE.HELPEXIT, "msg_NewFeature", {"Help_NewFeature", "Help_cmdHelp"}, False, False)
          End If
          tbarMain.Buttons(0).Pushed = False
          boolFeatureMessage = False
@@ -451,9 +450,9 @@ Inherits System.Windows.Forms.Form
                   End If
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
-                     frmFile = New Global.myCodes.frm_File(TBARTYPE.CANCELOKHELPLOCK, False, "")
+                     frmFile = New frm_File(TBARTYPE.CANCELOKHELPLOCK, False, "")
                   Else
-                     frmFile = New Global.myCodes.frm_File(TBARTYPE.CANCELOKHELP, False, "")
+                     frmFile = New frm_File(TBARTYPE.CANCELOKHELP, False, "")
                   End If
                   frmFile.ShowDialog()
                   frmFile.Dispose()
@@ -461,9 +460,9 @@ Inherits System.Windows.Forms.Form
                Case 1 ' mitNewCard
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
-                     frmCards = New Global.myCodes.frm_Cards(TBARTYPE.CANCELOKHELPLOCK, "")
+                     frmCards = New frm_Cards(TBARTYPE.CANCELOKHELPLOCK, "")
                   Else
-                     frmCards = New Global.myCodes.frm_Cards(TBARTYPE.CANCELOKHELP, "")
+                     frmCards = New frm_Cards(TBARTYPE.CANCELOKHELP, "")
                   End If
                   frmCards.ShowDialog()
                   frmCards.Dispose()
@@ -483,9 +482,9 @@ Inherits System.Windows.Forms.Form
                   End If
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
-                     frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, False, "")
+                     frmItem = New frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, False, "")
                   Else
-                     frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, False, "")
+                     frmItem = New frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, False, "")
                   End If
                   If frmItem.ShowDialog() = DialogResult.OK Then
                      Call LoadData(strCategoryID)
@@ -495,9 +494,9 @@ Inherits System.Windows.Forms.Form
                Case 3  ' mitNewCategory
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
-                     frmCategory = New Global.myCodes.frm_Category(TBARTYPE.CANCELOKHELPLOCK, False, "")
+                     frmCategory = New frm_Category(TBARTYPE.CANCELOKHELPLOCK, False, "")
                   Else
-                     frmCategory = New Global.myCodes.frm_Category(TBARTYPE.CANCELOKHELP, False, "")
+                     frmCategory = New frm_Category(TBARTYPE.CANCELOKHELP, False, "")
                   End If
                   frmCategory.ShowDialog()
                   frmCategory.Dispose()
@@ -510,9 +509,9 @@ Inherits System.Windows.Forms.Form
                   End If
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
-                     frmTANList = New Global.myCodes.frm_TANList(TBARTYPE.CANCELOKHELPLOCK, False, "")
+                     frmTANList = New frm_TANList(TBARTYPE.CANCELOKHELPLOCK, False, "")
                   Else
-                     frmTANList = New Global.myCodes.frm_TANList(TBARTYPE.CANCELOKHELP, False, "")
+                     frmTANList = New frm_TANList(TBARTYPE.CANCELOKHELP, False, "")
                   End If
                   frmTANList.ShowDialog()
                   frmTANList.Dispose()
@@ -525,9 +524,9 @@ Inherits System.Windows.Forms.Form
                   Cursor.Current = Cursors.WaitCursor
 
                   If clsSafe.SAFE = True Then
-                     frmPassword = New Global.myCodes.frm_Password(TBARTYPE.CANCELOKHELPLOCK)
+                     frmPassword = New frm_Password(TBARTYPE.CANCELOKHELPLOCK)
                   Else
-                     frmPassword = New Global.myCodes.frm_Password(TBARTYPE.CANCELOKHELP)
+                     frmPassword = New frm_Password(TBARTYPE.CANCELOKHELP)
                   End If
                   frmPassword.ShowDialog()
                   ' Setting DialogResult on a form shown modally ends that form. Retry tells the
@@ -542,9 +541,9 @@ Inherits System.Windows.Forms.Form
                Case 1 ' mitProgramCards
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
-                     frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.Card, False)
+                     frmChoice = New frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.Card, False)
                   Else
-                     frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.Card, False)
+                     frmChoice = New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.Card, False)
                   End If
                   frmChoice.ShowDialog()
                   frmChoice.Dispose()
@@ -553,9 +552,9 @@ Inherits System.Windows.Forms.Form
                   Cursor.Current = Cursors.WaitCursor
 
                   If clsSafe.SAFE = True Then
-                     frmCardImEx = New Global.myCodes.frm_CardImEx(TBARTYPE.CANCELOKHELPLOCK)
+                     frmCardImEx = New frm_CardImEx(TBARTYPE.CANCELOKHELPLOCK)
                   Else
-                     frmCardImEx = New Global.myCodes.frm_CardImEx(TBARTYPE.CANCELOKHELP)
+                     frmCardImEx = New frm_CardImEx(TBARTYPE.CANCELOKHELP)
                   End If
                   frmCardImEx.ShowDialog()
                   frmCardImEx.Dispose()
@@ -564,9 +563,9 @@ Inherits System.Windows.Forms.Form
                   Cursor.Current = Cursors.WaitCursor
 
                   If clsSafe.SAFE = True Then
-                     frmImEx = New Global.myCodes.frm_ImEx(TBARTYPE.CANCELOKHELPLOCK)
+                     frmImEx = New frm_ImEx(TBARTYPE.CANCELOKHELPLOCK)
                   Else
-                     frmImEx = New Global.myCodes.frm_ImEx(TBARTYPE.CANCELOKHELP)
+                     frmImEx = New frm_ImEx(TBARTYPE.CANCELOKHELP)
                   End If
                   frmImEx.ShowDialog()
                   frmImEx.Dispose()
@@ -587,18 +586,18 @@ Inherits System.Windows.Forms.Form
                Case 0 ' first steps
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE Then
-                     ShowHelp(Menu, frmLogIn.limgSmall, 2, "mitExtrasFirstSteps", {"Help_FirstSteps1", "Help_FirstSteps2", "Help_FirstSteps3", "Help_FirstSteps4", "Help_FirstSteps5", "Help_FirstSteps6", "Help_FirstSteps7", "Help_FirstSteps8", "Help_FirstSteps9", "Help_FirstSteps10", "Help_FirstSteps11", "Help_FirstSteps12", "Help_FirstSteps13"}, False, True)
+                     ShowHelp(Menu, frmLogIn.limgSmall, TBARTYPE.HELPEXITLOCK, "mitExtrasFirstSteps", {"Help_FirstSteps1", "Help_FirstSteps2", "Help_FirstSteps3", "Help_FirstSteps4", "Help_FirstSteps5", "Help_FirstSteps6", "Help_FirstSteps7", "Help_FirstSteps8", "Help_FirstSteps9", "Help_FirstSteps10", "Help_FirstSteps11", "Help_FirstSteps12", "Help_FirstSteps13"}, False, True)
                   Else
-                     ShowHelp(Menu, frmLogIn.limgSmall, 1, "mitExtrasFirstSteps", {"Help_FirstSteps1", "Help_FirstSteps2", "Help_FirstSteps3", "Help_FirstSteps4", "Help_FirstSteps5", "Help_FirstSteps6", "Help_FirstSteps7", "Help_FirstSteps8", "Help_FirstSteps9", "Help_FirstSteps10", "Help_FirstSteps11", "Help_FirstSteps12", "Help_FirstSteps13"}, False, True)
+                     ShowHelp(Menu, frmLogIn.limgSmall, TBARTYPE.HELPEXIT, "mitExtrasFirstSteps", {"Help_FirstSteps1", "Help_FirstSteps2", "Help_FirstSteps3", "Help_FirstSteps4", "Help_FirstSteps5", "Help_FirstSteps6", "Help_FirstSteps7", "Help_FirstSteps8", "Help_FirstSteps9", "Help_FirstSteps10", "Help_FirstSteps11", "Help_FirstSteps12", "Help_FirstSteps13"}, False, True)
                   End If
                   tbarMain.Buttons(0).Pushed = False
 
                Case 1 ' password generator
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
-                     frmPWGen = New Global.myCodes.frm_PWGen(TBARTYPE.BACKHELPLOCK)
+                     frmPWGen = New frm_PWGen(TBARTYPE.BACKHELPLOCK)
                   Else
-                     frmPWGen = New Global.myCodes.frm_PWGen(TBARTYPE.BACKHELP)
+                     frmPWGen = New frm_PWGen(TBARTYPE.BACKHELP)
                   End If
                   frmPWGen.ShowDialog()
                   frmPWGen.Dispose()
@@ -608,15 +607,15 @@ Inherits System.Windows.Forms.Form
                   Cursor.Current = Cursors.WaitCursor
                   If clsSafe.SAFE = True Then
                      If License.REGISTERED = True Then
-                        frmInfo = New Global.myCodes.frm_Info(TBARTYPE.BACK)
+                        frmInfo = New frm_Info(TBARTYPE.BACK)
                      Else
-                        frmInfo = New Global.myCodes.frm_Info(TBARTYPE.CANCELOKHELPLOCK)
+                        frmInfo = New frm_Info(TBARTYPE.CANCELOKHELPLOCK)
                      End If
                   Else
                      If License.REGISTERED = True Then
-                        frmInfo = New Global.myCodes.frm_Info(TBARTYPE.BACK)
+                        frmInfo = New frm_Info(TBARTYPE.BACK)
                      Else
-                        frmInfo = New Global.myCodes.frm_Info(TBARTYPE.CANCELOKHELP)
+                        frmInfo = New frm_Info(TBARTYPE.CANCELOKHELP)
                      End If
                   End If
                   If frmInfo.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -648,9 +647,9 @@ Inherits System.Windows.Forms.Form
 
             If clsSafe.SAFE = True Then
                ' The help pages include Help_cmdLock only when the lock button is shown.
-               ShowHelp(Menu, frmLogIn.limgSmall, 2, "lblHelpCaption", {"Help_Main1", "Help_Main2", "Help_Main3", "Help_Main4", "Help_cmdEdit", "Help_cmdDel", "Help_Main5", "Help_Main6", "Help_Main7", "Help_Main8", "Help_Main9", "Help_Main9a", "Help_Main10", "Help_cmdHelp", "Help_Main11", "Help_cmdLock"}, False, False)
+               ShowHelp(Menu, frmLogIn.limgSmall, TBARTYPE.HELPEXITLOCK, "lblHelpCaption", {"Help_Main1", "Help_Main2", "Help_Main3", "Help_Main4", "Help_cmdEdit", "Help_cmdDel", "Help_Main5", "Help_Main6", "Help_Main7", "Help_Main8", "Help_Main9", "Help_Main9a", "Help_Main10", "Help_cmdHelp", "Help_Main11", "Help_cmdLock"}, False, False)
             Else
-               ShowHelp(Menu, frmLogIn.limgSmall, 1, "lblHelpCaption", {"Help_Main1", "Help_Main2", "Help_Main3", "Help_Main4", "Help_cmdEdit", "Help_cmdDel", "Help_Main5", "Help_Main6", "Help_Main7", "Help_Main8", "Help_Main9", "Help_Main9a", "Help_Main10", "Help_cmdHelp", "Help_Main11"}, False, False)
+               ShowHelp(Menu, frmLogIn.limgSmall, TBARTYPE.HELPEXIT, "lblHelpCaption", {"Help_Main1", "Help_Main2", "Help_Main3", "Help_Main4", "Help_cmdEdit", "Help_cmdDel", "Help_Main5", "Help_Main6", "Help_Main7", "Help_Main8", "Help_Main9", "Help_Main9a", "Help_Main10", "Help_cmdHelp", "Help_Main11"}, False, False)
             End If
             tbarMain.Buttons(0).Pushed = False
 
@@ -704,9 +703,9 @@ Inherits System.Windows.Forms.Form
       Cursor.Current = Cursors.WaitCursor
 
       If clsSafe.SAFE = True Then
-         frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.Category, True)
+         frmChoice = New frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.Category, True)
       Else
-         frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.Category, True)
+         frmChoice = New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.Category, True)
       End If
 
       frmChoice.strID = strCategoryName
@@ -756,9 +755,9 @@ Inherits System.Windows.Forms.Form
 
       Cursor.Current = Cursors.WaitCursor
       If clsSafe.SAFE = True Then
-         frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, False, "")
+         frmItem = New frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, False, "")
       Else
-         frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, False, "")
+         frmItem = New frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, False, "")
       End If
       If frmItem.ShowDialog() = DialogResult.OK Then
          Call LoadData(strCategoryID)
@@ -774,9 +773,9 @@ Inherits System.Windows.Forms.Form
    Private Sub cmdFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFile.Click
       Cursor.Current = Cursors.WaitCursor
       If clsSafe.SAFE = True Then
-         frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.File, True)
+         frmChoice = New frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.File, True)
       Else
-         frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.File, True)
+         frmChoice = New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.File, True)
       End If
       frmChoice.ShowDialog()
       frmChoice.Dispose()
@@ -785,9 +784,9 @@ Inherits System.Windows.Forms.Form
    Private Sub cmdTAN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTAN.Click
       Cursor.Current = Cursors.WaitCursor
       If clsSafe.SAFE = True Then
-         frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.TAN, True)
+         frmChoice = New frm_Choice(TBARTYPE.BACKADDHELPLOCK, frm_Choice.CHOICETYPE.TAN, True)
       Else
-         frmChoice = New Global.myCodes.frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.TAN, True)
+         frmChoice = New frm_Choice(TBARTYPE.BACKADDHELP, frm_Choice.CHOICETYPE.TAN, True)
       End If
       frmChoice.ShowDialog()
       frmChoice.Dispose()
@@ -846,9 +845,9 @@ Inherits System.Windows.Forms.Form
                   Call OpenRecord(e.DataRow(0).ToString, e.RowIndex)
                Case 2 ' edit
                   If clsSafe.SAFE = True Then
-                     frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, True, e.DataRow(0).ToString)
+                     frmItem = New frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, True, e.DataRow(0).ToString)
                   Else
-                     frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, True, e.DataRow(0).ToString)
+                     frmItem = New frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, True, e.DataRow(0).ToString)
                   End If
                   Select Case frmItem.ShowDialog()
                      Case DialogResult.OK
@@ -875,9 +874,9 @@ Inherits System.Windows.Forms.Form
                   CloseRecord(e.RowIndex)
                Case 2 ' edit
                   If clsSafe.SAFE = True Then
-                     frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, True, e.DataRow(0).ToString)
+                     frmItem = New frm_Item(TBARTYPE.CANCELOKHELPLOCK, strCategoryID, True, e.DataRow(0).ToString)
                   Else
-                     frmItem = New Global.myCodes.frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, True, e.DataRow(0).ToString)
+                     frmItem = New frm_Item(TBARTYPE.CANCELOKHELP, strCategoryID, True, e.DataRow(0).ToString)
                   End If
                   Select Case frmItem.ShowDialog()
                      Case DialogResult.OK
@@ -1015,7 +1014,7 @@ Inherits System.Windows.Forms.Form
          CardData = clsSettings.CardsGetCard(intLT.getMessage("lblStandard"))
       End If
 
-      frmDetails = New Global.myCodes.frm_Details(ItemData, CardData)
+      frmDetails = New frm_Details(ItemData, CardData)
       frmDetails.ShowDialog()
       frmDetails.Dispose()
    End Sub

@@ -126,8 +126,6 @@ Public Class frm_Password
     End Sub
 
     Private Sub tbarMain_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tbarMain.ButtonClick
-        Dim frmTemp As frm_LogIn
-        Dim limgSmall As ImageList
 
         ' Buttons are told apart by image index, so the TBarButton values must match the image
         ' positions used by FillToolBar.
@@ -148,26 +146,14 @@ Public Class frm_Password
 
                 ' Only the help for changing a password lists the lock button.
                 If clsSafe.SAFE Then
-                    ' The login form's image list is lent to ShowHelp. Whatever limgSmall holds
-                    ' afterwards is stored back on the login form.
-                    frmTemp = frmLogIn
-                    limgSmall = frmTemp.limgSmall
-
-                    ShowHelp(Nothing, limgSmall, TBARTYPE.CANCELOKHELPLOCK, "lblHelpCaption", _
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELPLOCK, "lblHelpCaption", _
                              New String() {"Help_Password1", "Help_Password2", "Help_Password3", _
                                            "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp", "Help_cmdLock"}, False, False)
 
-                    frmTemp.limgSmall = limgSmall
-
                 Else
-                    frmTemp = frmLogIn
-                    limgSmall = frmTemp.limgSmall
-
-                    ShowHelp(Nothing, limgSmall, TBARTYPE.CANCELOKHELP, "lblHelpCaption", _
+                    ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.CANCELOKHELP, "lblHelpCaption", _
                              New String() {"Help_Password1", "Help_Password2", "Help_Password3", _
                                            "Help_cmdCancel", "Help_cmdOK", "Help_cmdHelp"}, False, False)
-
-                    frmTemp.limgSmall = limgSmall
 
                 End If
 
@@ -216,9 +202,8 @@ Public Class frm_Password
             Exit Sub
         End If
 
-        ' A value of 2 is DialogResult.Cancel, so cancelling skips all checks and leaves the
-        ' password as it was.
-        If Me.DialogResult = 2 Then
+        ' Cancelling skips all checks and leaves the password as it was.
+        If Me.DialogResult = Windows.Forms.DialogResult.Cancel Then
             'cancel
             Exit Sub
         End If

@@ -45,7 +45,7 @@ Partial Class frm_Settings
         Dim dtvchkEnableSound As Resco.Controls.ItemCheckBox = New Resco.Controls.ItemCheckBox
         Dim item6 As Resco.Controls.Item = New Resco.Controls.Item
         Dim dtvcbxFontsize As Resco.Controls.ItemComboBox = New Resco.Controls.ItemComboBox
-        Dim ResourceManager As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frm_Settings))
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frm_Settings))
         Me.mnuMain = New System.Windows.Forms.MainMenu
         Me.tbarMain = New System.Windows.Forms.ToolBar
         Me.pnlSettings = New System.Windows.Forms.Panel
@@ -182,7 +182,7 @@ Partial Class frm_Settings
         Me.Controls.Add(Me.pnlSettings)
         Me.Controls.Add(Me.tbarMain)
         Me.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular)
-        Me.Icon = CType(ResourceManager.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Menu = Me.mnuMain
         Me.Text = "myCodes Pro"
 

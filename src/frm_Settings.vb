@@ -15,7 +15,7 @@ Public Class frm_Settings
     End Sub
 #End Region
 
-    Private Sub frm_Choice_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frm_Settings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Cursor.Current = Cursors.WaitCursor
         Call LoadText()
         Call LoadColors()
@@ -31,10 +31,10 @@ Public Class frm_Settings
             ' passes the match check.
             dtvSettings.Items("dtvtxtPass").Text = .PASSWORD
             dtvSettings.Items("dtvtxtPassRep").Text = .PASSWORD
-            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(CStr(5 & " " & intLT.getMessage("lblMinutes")))
-            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(CStr(15 & " " & intLT.getMessage("lblMinutes")))
-            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(CStr(30 & " " & intLT.getMessage("lblMinutes")))
-            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(CStr(60 & " " & intLT.getMessage("lblMinutes")))
+            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(5 & " " & intLT.getMessage("lblMinutes"))
+            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(15 & " " & intLT.getMessage("lblMinutes"))
+            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(30 & " " & intLT.getMessage("lblMinutes"))
+            CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).Add(60 & " " & intLT.getMessage("lblMinutes"))
             ' IDLETIME is stored as a list index, not minutes: 0=5, 1=15, 2=30, 3=60. The Add
             ' order above must stay in step with it.
             CType(dtvSettings.Items("dtvcbxIdleTime"), ItemComboBox).SelectedIndex = .IDLETIME

@@ -290,7 +290,7 @@ Partial Public Class frm_TANItems
                         strHelp(6) = "Help_cmdBack"
                         strHelp(7) = "Help_cmdHelp"
                         strHelp(8) = "Help_cmdLock"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", strHelp, False, False)
                     Else
                         ReDim strHelp(7)
                         strHelp(0) = "Help_TANItems_Use1"
@@ -301,7 +301,7 @@ Partial Public Class frm_TANItems
                         strHelp(5) = "Help_TANItems_Use6"
                         strHelp(6) = "Help_cmdBack"
                         strHelp(7) = "Help_cmdHelp"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELP, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.BACKHELP, "lblHelpCaption", strHelp, False, False)
                     End If
                 Else
                     'TAN show
@@ -315,7 +315,7 @@ Partial Public Class frm_TANItems
                         strHelp(5) = "Help_cmdBack"
                         strHelp(6) = "Help_cmdHelp"
                         strHelp(7) = "Help_cmdLock"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.BACKHELPLOCK, "lblHelpCaption", strHelp, False, False)
                     Else
                         ReDim strHelp(6)
                         strHelp(0) = "Help_TANItems_Edit1"
@@ -325,7 +325,7 @@ Partial Public Class frm_TANItems
                         strHelp(4) = "Help_cmdEdit"
                         strHelp(5) = "Help_cmdBack"
                         strHelp(6) = "Help_cmdHelp"
-                        ShowHelp(Nothing, CType(frmLogIn, frm_LogIn).limgSmall, TBARTYPE.BACKHELP, "lblHelpCaption", strHelp, False, False)
+                        ShowHelp(Nothing, frmLogIn.limgSmall, TBARTYPE.BACKHELP, "lblHelpCaption", strHelp, False, False)
                     End If
                 End If
 
@@ -489,7 +489,7 @@ Partial Public Class frm_TANItems
         ' The template index tells the mode and state of the clicked row. 0 is an unused row
         ' in show mode and 2 an unused row in use mode; clicks on used rows (1 and 3) do
         ' nothing.
-        Select Case CType(e, Resco.Controls.RowEventArgs).DataRow.CurrentTemplateIndex
+        Select Case e.DataRow.CurrentTemplateIndex
             Case 0
                 Select Case e.CellIndex
                     Case 2
@@ -497,20 +497,20 @@ Partial Public Class frm_TANItems
                         dtvTANItems.Items.Item("dtvlnkAdd").Text = intLT.getMessage("dtvTANItemslnkAdd_Edit")
                         ' Cell 2 is the edit icon. The row's ID and TAN go into the entry
                         ' fields, and the link shows the edit text until the next save.
-                        dtvTANItems.Items.Item("dtvtxtCounter").Text = CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TANID")
-                        dtvTANItems.Items.Item("dtvtxtTAN").Text = CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TAN")
+                        dtvTANItems.Items.Item("dtvtxtCounter").Text = e.DataRow.Item("TANID")
+                        dtvTANItems.Items.Item("dtvtxtTAN").Text = e.DataRow.Item("TAN")
                         bTANEdit = True
                 End Select
             Case 2
                 Select Case e.CellIndex
                     Case 0, 1
                         'select the right id into the combobox
-                        CType(dtvTANItems.Items.Item("dtvcbxTANID"), Resco.Controls.ItemComboBox).SelectedItem = CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TANID")
+                        CType(dtvTANItems.Items.Item("dtvcbxTANID"), Resco.Controls.ItemComboBox).SelectedItem = e.DataRow.Item("TANID")
                     Case 2
                         'use the tan
-                        OpenNETCF.Windows.Forms.Clipboard.SetClipboardText(CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TAN").ToString)
+                        OpenNETCF.Windows.Forms.Clipboard.SetClipboardText(e.DataRow.Item("TAN").ToString)
                         SoundHint(SOUNDTYPE.MENUOPEN)
-                        If clsSafe.TANUseTAN(strListID, CType(e, Resco.Controls.RowEventArgs).DataRow.Item("TANID"), "") = False Then
+                        If clsSafe.TANUseTAN(strListID, e.DataRow.Item("TANID"), "") = False Then
                             MessageBox.Show(intLT.getMessage("msgErr_TryAgain"), intLT.getMessage("msgCapt_Error"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                             Exit Sub
                         End If
