@@ -77,6 +77,8 @@ Public Class FileTests
         Using d As New Dialogs(
             Sub(f)
                 frmFile = CType(f, frm_File)
+                ' Mono's file dialog opens in the folder it last showed; one since deleted stops it with a message.
+                frmFile.dlgFile.InitialDirectory = DataDir.Replace("\", "/")
                 Later(f, Sub()
                              Raise(frmFile.dtvFile, "ItemClick", New ItemEventArgs(frmFile.dtvFile.Items("dtvlnkAction")))
                              f.DialogResult = DialogResult.OK
