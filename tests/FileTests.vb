@@ -16,10 +16,7 @@ Public Class FileTests
             Sub(f)
                 Dim file As frm_File = CType(f, frm_File)
                 CType(file.dtvFile.Items("dtvcbxType"), ItemComboBox).SelectedIndex = 1
-                Later(f, Sub()
-                             Raise(file.dtvFile, "ItemClick", New ItemEventArgs(file.dtvFile.Items("dtvlnkAction")))
-                             f.DialogResult = DialogResult.OK
-                         End Sub)
+                TapLinkThenOK(f, file.dtvFile, "dtvlnkAction")
             End Sub,
             Sub(f)
                 Dim pad As PictureBox = CType(f, frm_Signature).pbxSignature
@@ -79,10 +76,7 @@ Public Class FileTests
                 frmFile = CType(f, frm_File)
                 ' Mono's file dialog opens in the folder it last showed; one since deleted stops it with a message.
                 frmFile.dlgFile.InitialDirectory = DataDir.Replace("\", "/")
-                Later(f, Sub()
-                             Raise(frmFile.dtvFile, "ItemClick", New ItemEventArgs(frmFile.dtvFile.Items("dtvlnkAction")))
-                             f.DialogResult = DialogResult.OK
-                         End Sub)
+                TapLinkThenOK(f, frmFile.dtvFile, "dtvlnkAction")
             End Sub,
             Sub(f)
                 Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance

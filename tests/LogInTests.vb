@@ -177,6 +177,14 @@ Friend Module JobSteps
                                  End Sub))
     End Sub
 
+    ' Taps a link of the window's detail view once Dialogs' poll has returned, then closes the window with OK.
+    Friend Sub TapLinkThenOK(ByVal f As Form, ByVal dtv As DetailView, ByVal Link As String)
+        Later(f, Sub()
+                     Raise(dtv, "ItemClick", New ItemEventArgs(dtv.Items(Link)))
+                     f.DialogResult = DialogResult.OK
+                 End Sub)
+    End Sub
+
     ' A row of a pop-up menu of the login window: 0 Database, 1 Program, 2 Extras.
     Friend Sub MenuRow(ByVal Menu As Integer, ByVal Row As Integer)
         Dim ladv As AdvancedList = frmLogIn.advL_MenuSys

@@ -18,10 +18,7 @@ Public Class TANListTests
                 Dim list As frm_TANList = CType(f, frm_TANList)
                 list.dtvTANList.Items("dtvtxtName").Text = "Bank"
                 list.dtvTANList.Items("dtvtxtListID").Text = "17"
-                Later(f, Sub()
-                                       Raise(list.dtvTANList, "ItemClick", New ItemEventArgs(list.dtvTANList.Items("dtvlnkTANs")))
-                                       f.DialogResult = DialogResult.OK
-                                   End Sub)
+                TapLinkThenOK(f, list.dtvTANList, "dtvlnkTANs")
             End Sub,
             Sub(f)
                 Dim items As frm_TANItems = CType(f, frm_TANItems)
@@ -89,10 +86,7 @@ Public Class TANListTests
             Sub(f)
                 Dim list As frm_TANList = CType(f, frm_TANList)
                 list.dtvTANList.Items("dtvtxtAccount").Text = "DE12"
-                Later(f, Sub()
-                                       Raise(list.dtvTANList, "ItemClick", New ItemEventArgs(list.dtvTANList.Items("dtvlnkTANs")))
-                                       f.DialogResult = DialogResult.OK
-                                   End Sub)
+                TapLinkThenOK(f, list.dtvTANList, "dtvlnkTANs")
             End Sub,
             Sub(f)
                 Dim items As frm_TANItems = CType(f, frm_TANItems)
